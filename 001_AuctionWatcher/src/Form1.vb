@@ -552,16 +552,16 @@ Public Class Form1
             ' 状態に応じてハイライト
             If rec(6) <> "0" Then
                 ' 未回答の質問
-                Me.ListView1.Items(Count).BackColor = Color.FromArgb(0, 155, 255, 155)
+                Me.ListView1.Items(Count).BackColor = Color.FromArgb(155, 255, 155)
             ElseIf rec(3) <> "0" Then
                 ' 入札
-                Me.ListView1.Items(Count).BackColor = Color.FromArgb(0, 153, 192, 255)
+                Me.ListView1.Items(Count).BackColor = Color.FromArgb(153, 192, 255)
             ElseIf MenuItem30.Checked = False AndAlso rec(5) <> "0" Then
                 ' 違反申告
-                Me.ListView1.Items(Count).BackColor = Color.FromArgb(0, 255, 0, 0)
+                Me.ListView1.Items(Count).BackColor = Color.FromArgb(255, 0, 0)
             ElseIf mitou <> "0" Then
                 ' 値下げ交渉
-                Me.ListView1.Items(Count).BackColor = Color.FromArgb(0, 255, 204, 0)
+                Me.ListView1.Items(Count).BackColor = Color.FromArgb(255, 204, 0)
             End If
 
             ' After the last row, the run ends: the stage becomes "LoadEnd", the transaction is

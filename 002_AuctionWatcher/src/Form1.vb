@@ -389,12 +389,12 @@ Public Class Form1
             ListView1.Items(Count).SubItems(12).Text = PageData(6)
 
             If Not PageData(6) = "0" Then
-                ListView1.Items(Count).BackColor = Color.FromArgb(0, 155, 255, 155) '緑
+                ListView1.Items(Count).BackColor = Color.FromArgb(155, 255, 155) '緑
             ElseIf Not PageData(3) = "0" Then
-                ListView1.Items(Count).BackColor = Color.FromArgb(0, 153, 192, 255) '青
+                ListView1.Items(Count).BackColor = Color.FromArgb(153, 192, 255) '青
             ElseIf MenuItem30.Checked = False Then
                 If Not PageData(5) = "0" Then
-                    ListView1.Items(Count).BackColor = Color.FromArgb(0, 255, 0, 0) '赤
+                    ListView1.Items(Count).BackColor = Color.FromArgb(255, 0, 0) '赤
                 End If
             End If
 
