@@ -82,14 +82,15 @@ End Module
 
 ''' <summary>
 ''' Answers the modal windows that open while it lives (message boxes, the login window, save
-''' dialogs): by default each is answered with its accept button or closed; Seen keeps their texts.
+''' dialogs): by default each is answered with its accept button or closed, a login window once its
+''' page has loaded; Seen keeps their texts.
 ''' </summary>
 Friend Class Dialogs
     Implements IDisposable
 
     Friend ReadOnly Seen As New List(Of String)
     ''' <summary>Decides when an open modal window is answered; it may act on the window first.</summary>
-    Friend Answer As Func(Of Form, Boolean) = Function(f) True
+    Friend Answer As Func(Of Form, Boolean) = Function(f) f.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().All(Function(b) b.Text <> "")
     Private WithEvents Ticker As New System.Windows.Forms.Timer() With {.Interval = 100}
 
     Friend Sub New()
@@ -142,5 +143,57 @@ Friend Class Site
     Friend Sub Dispose() Implements IDisposable.Dispose
         Server.Kill()
         Server.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>A program's main window, started as the program starts it, used through its menus.</summary>
+Friend Class Window
+    Implements IDisposable
+
+    Friend ReadOnly Form As Form
+    Friend ReadOnly Dialogs As New Dialogs()
+
+    ''' <param name="part">1 for 001_AuctionWatcher, 2 for 002_AuctionWatcher.</param>
+    Friend Sub New(ByVal part As Integer)
+        Form = If(part = 1, CType(New AuctionWatcher.Form1(), Form), New AuctionWatcher_.Form1())
+        Form.Show()
+    End Sub
+
+    Friend ReadOnly Property List As ListView
+        Get
+            Return Form.Controls.OfType(Of ListView)().Single()
+        End Get
+    End Property
+
+    ''' <summary>Status bar panels: 0 the browser's status, 1 auto refresh, 2 progress.</summary>
+    Friend Function Panel(ByVal index As Integer) As String
+        Return Form.Controls.OfType(Of StatusBar)().Single().Panels(index).Text
+    End Function
+
+    Friend Function Row(ByVal id As String) As ListViewItem
+        Return List.Items.Cast(Of ListViewItem)().Single(Function(r) r.SubItems(1).Text = id)
+    End Function
+
+    Friend Function MenuItem(ByVal ParamArray path() As String) As MenuItem
+        Dim items As Menu.MenuItemCollection = Form.Menu.MenuItems
+        For Each text As String In path
+            MenuItem = items.Cast(Of MenuItem)().Single(Function(m) m.Text = text)
+            items = MenuItem.MenuItems
+        Next
+    End Function
+
+    Friend Sub Click(ByVal ParamArray path() As String)
+        MenuItem(path).PerformClick()
+    End Sub
+
+    ''' <summary>Waits for the start's refresh to end in a message (and the login window), then refreshes.</summary>
+    Friend Function Reload() As Boolean
+        WaitFor(Function() Dialogs.Seen.Count > 0 OrElse Panel(2).StartsWith("出品データ取得完了"))
+        Click("リスト更新(&R)", "実行")
+        Return WaitFor(Function() Panel(2).StartsWith("出品データ取得完了"))
+    End Function
+
+    Friend Sub Dispose() Implements IDisposable.Dispose
+        Dialogs.Dispose()
     End Sub
 End Class
