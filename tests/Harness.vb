@@ -98,7 +98,7 @@ Friend Class Dialogs
     End Sub
 
     Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(w) w.Modal).ToList()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(w) w.Modal AndAlso w.Visible).ToList()
             If Not Answer(f) Then Continue For
             Seen.Add(Describe(f))
             If f.AcceptButton IsNot Nothing Then
@@ -197,3 +197,21 @@ Friend Class Window
         Dialogs.Dispose()
     End Sub
 End Class
+
+Friend Module Shop
+    ''' <summary>One listing of each colour, the red one with a bidder-less violation report.</summary>
+    Friend Function Open() As Site
+        Return New Site("shop", Site.Listing("green", 1500, 0, 0, 1, 0, "3.00:00"), Site.Listing("blue", 2300, 4, 1, 0, 0, "05:30"),
+                        Site.Listing("red", 30000, 0, 2, 0, 0, "00:45:30"), Site.Listing("orange", 800, 0, 0, 0, 1, "1.00:30"))
+    End Function
+
+    ''' <summary>Records the URLs that the system's opener hands to the browser.</summary>
+    Friend Function RecordBrowser() As String
+        Dim record As String = Path.GetTempFileName()
+        Dim browser As String = record + ".sh"
+        File.WriteAllText(browser, "#!/bin/sh" + vbLf + "echo ""$1"" >> " + record + vbLf)
+        Process.Start("chmod", "+x " + browser).WaitForExit()
+        Environment.SetEnvironmentVariable("BROWSER", browser)
+        Return record
+    End Function
+End Module

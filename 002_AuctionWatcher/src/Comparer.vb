@@ -14,8 +14,9 @@ Public Class Comparer
     End Sub
 
     Public Sub New(ByVal Columns As Integer, ByVal sortOrder As System.Windows.Forms.SortOrder)
-        ' The first four columns sort as text and any later column sorts as a number.
-        If Columns < 4 Then
+        ' The first four columns and 001's end time (column 15) sort as text; any other column sorts
+        ' as a number.
+        If Columns < 4 OrElse Columns = 15 Then
             ComparisonMode = AuctionWatcher_.ComparisonMode.String
         Else
             ComparisonMode = AuctionWatcher_.ComparisonMode.Number

@@ -166,7 +166,7 @@ Public Class Form1
                 Dim pageUri As Uri = Nothing
                 If Uri.TryCreate(ListView1.SelectedItems.Item(0).Text, UriKind.Absolute, pageUri) AndAlso
                    (pageUri.Scheme = Uri.UriSchemeHttp OrElse pageUri.Scheme = Uri.UriSchemeHttps) Then
-                    Diagnostics.Process.Start(pageUri.AbsoluteUri)
+                    CreateObject("WScript.Shell").Run("""" & pageUri.AbsoluteUri & """")
                 End If
             End If
         End If
