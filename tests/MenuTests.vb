@@ -75,4 +75,155 @@ Public Class MenuTests
                        End Sub)
         End Using
     End Sub
+
+    Private Shared Function Ids(ByVal w As Window) As IEnumerable(Of String)
+        Return w.List.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(1).Text).ToList()
+    End Function
+
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub ColumnClicksSortAndFlipButAreRefusedWhileLoading(ByVal part As Integer)
+        Using site As Site = Shop.Open()
+            OnUiThread(Sub()
+                           FreshStart()
+                           Using w As New Window(part)
+                               Assert.True(w.Reload())
+                               w.Click("リスト更新(&R)", "実行")
+                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
+                               Assert.Contains("読み込み中はソートできません。", w.Dialogs.Seen.Last())
+                               Assert.True(WaitFor(Function() w.Panel(2).StartsWith("出品データ取得完了")))
+                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(5))
+                               Assert.Equal({"red", "blue", "green", "orange"}, Ids(w))
+                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(5))
+                               Assert.Equal({"orange", "green", "blue", "red"}, Ids(w))
+                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
+                               Assert.Equal({"red", "orange", "green", "blue"}, Ids(w))
+                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(w.List.Columns.Count - 1))
+                               Assert.Equal({"red", "blue", "orange", "green"}, Ids(w))
+                           End Using
+                       End Sub)
+        End Using
+    End Sub
+
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub TextSizeSetsTheListFontAndChecksItsItem(ByVal part As Integer)
+        OnUiThread(Sub()
+                       FreshStart()
+                       PointHttpAt(FreePort())
+                       Using w As New Window(part)
+                           w.Click("オプション(&O)", "文字サイズ", "大")
+                           Assert.Equal(16, w.List.Font.Size)
+                           Assert.Equal({True, False, False}, w.MenuItem("オプション(&O)", "文字サイズ").MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Checked))
+                           w.Click("オプション(&O)", "文字サイズ", "中")
+                           Assert.Equal(12, w.List.Font.Size)
+                           Assert.True(w.MenuItem("オプション(&O)", "文字サイズ", "中").Checked)
+                       End Using
+                   End Sub)
+    End Sub
+
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub AutoRefreshSetsTheTimerThatReloadsAndNoRefreshStopsIt(ByVal part As Integer)
+        Using site As Site = Shop.Open()
+            OnUiThread(Sub()
+                           FreshStart()
+                           Using w As New Window(part)
+                               Assert.True(w.Reload())
+                               w.Click("オプション(&O)", "自動更新", "15分")
+                               Dim timer As Timer = CType(w.Form.GetType().GetProperty("Timer1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(w.Form), Timer)
+                               Assert.True(w.MenuItem("オプション(&O)", "自動更新", "15分").Checked)
+                               Assert.Equal("自動更新：15分", w.Panel(1))
+                               Assert.True(timer.Enabled)
+                               Assert.Equal(900000, timer.Interval)
+                               w.List.Items.RemoveAt(0)
+                               timer.Interval = 100
+                               Assert.True(WaitFor(Function() w.List.Items.Count = 4 AndAlso w.Panel(2).StartsWith("出品データ取得完了")))
+                               w.Click("オプション(&O)", "自動更新", "更新しない")
+                               Assert.False(timer.Enabled)
+                               Assert.False(w.MenuItem("オプション(&O)", "自動更新", "15分").Checked)
+                               Assert.Equal("自動更新：無効", w.Panel(1))
+                           End Using
+                       End Sub)
+        End Using
+    End Sub
+
+    <Theory, InlineData(1, "項目の反転"), InlineData(2, "反転の設定")>
+    Public Sub IgnoringViolationsTakesRedFromTheNextRefreshAndTheHtml(ByVal part As Integer, ByVal menu As String)
+        Using site As Site = Shop.Open()
+            OnUiThread(Sub()
+                           FreshStart()
+                           Using w As New Window(part)
+                               Assert.True(w.Reload())
+                               w.Click("オプション(&O)", menu, "違反申告を無視する")
+                               Assert.True(w.MenuItem("オプション(&O)", menu, "違反申告を無視する").Checked)
+                               Assert.Equal(Drawing.Color.FromArgb(255, 0, 0), w.Row("red").BackColor)
+                               Assert.True(w.Reload())
+                               Assert.Equal(w.List.BackColor, w.Row("red").BackColor)
+                               w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
+                               Assert.DoesNotContain("#FF0000", SavedFile(w))
+                           End Using
+                       End Sub)
+        End Using
+    End Sub
+
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub SettingsWrittenOnCloseAreRestoredOnTheNextStart(ByVal part As Integer)
+        OnUiThread(Sub()
+                       FreshStart()
+                       PointHttpAt(FreePort())
+                       Using w As New Window(part)
+                           w.Click("オプション(&O)", "文字サイズ", "中")
+                           w.Click("オプション(&O)", "自動更新", "30分")
+                           w.Click("オプション(&O)", If(part = 1, "項目の反転", "反転の設定"), "違反申告を無視する")
+                           w.Form.Bounds = New Drawing.Rectangle(40, 30, 900, 500)
+                           w.List.Columns(2).Width = 150
+                           w.Form.Close()
+                       End Using
+                       Assert.True(File.Exists(Path.Combine(StartFolder, "setting.ini")))
+                       Using w As New Window(part)
+                           Assert.Equal(New Drawing.Rectangle(40, 30, 900, 500), w.Form.Bounds)
+                           Assert.Equal(150, w.List.Columns(2).Width)
+                           Assert.Equal(12, w.List.Font.Size)
+                           Assert.True(w.MenuItem("オプション(&O)", "文字サイズ", "中").Checked)
+                           Assert.True(w.MenuItem("オプション(&O)", "自動更新", "30分").Checked)
+                           Assert.Equal("自動更新：30分", w.Panel(1))
+                           Assert.True(w.MenuItem("オプション(&O)", If(part = 1, "項目の反転", "反転の設定"), "違反申告を無視する").Checked)
+                       End Using
+                   End Sub)
+    End Sub
+
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub TheOlderSettingsLayoutIsRead(ByVal part As Integer)
+        OnUiThread(Sub()
+                       FreshStart()
+                       PointHttpAt(FreePort())
+                       File.WriteAllText(Path.Combine(StartFolder, "setting.ini"), "[ListViewWidth]=91,140,102,85,85,43,51,51,43,48,69,65,51,69,120" + vbCrLf + "[WindowWidth]=800" + vbCrLf + "[WindowHeight]=400" + vbCrLf)
+                       Using w As New Window(part)
+                           Assert.Equal(New Drawing.Size(800, 400), w.Form.Size)
+                           Assert.Equal(140, w.List.Columns(2).Width)
+                       End Using
+                   End Sub)
+    End Sub
+
+    <Theory, InlineData(1, "出品アナライザー2.27"), InlineData(2, "オークションウォッチャー1.96")>
+    Public Sub VersionInfoShowsTheNameAndVersion(ByVal part As Integer, ByVal nameAndVersion As String)
+        OnUiThread(Sub()
+                       PointHttpAt(FreePort())
+                       Using w As New Window(part)
+                           w.Click("ヘルプ(&H)", "バージョン情報(&V)")
+                           Assert.StartsWith("バージョン情報: ", w.Dialogs.Seen.Last())
+                           Assert.Contains(nameAndVersion + "　　　　", w.Dialogs.Seen.Last())
+                       End Using
+                   End Sub)
+    End Sub
+
+    <Theory, InlineData("AuctionWatcher.exe", "2\.27$"), InlineData("AuctionWatcher_.exe", "1\.96$")>
+    Public Sub ExitEndsTheProgram(ByVal exe As String, ByVal title As String)
+        Dim info As New ProcessStartInfo("mono", exe) With {.UseShellExecute = False, .WorkingDirectory = StartFolder}
+        info.EnvironmentVariables("http_proxy") = "http://127.0.0.1:" + FreePort().ToString()
+        Using program As Process = Process.Start(info)
+            ' The start ends in the network message: answer it, then ファイル→終了(X).
+            Process.Start("xdotool", "search --sync --onlyvisible --name ^OK$ windowfocus key Return").WaitForExit()
+            Process.Start("xdotool", "search --sync --onlyvisible --name " + title + " windowfocus key alt+f x").WaitForExit()
+            Assert.True(program.WaitForExit(20000))
+        End Using
+    End Sub
 End Class

@@ -46,6 +46,13 @@ Public Class ComparerTests
     End Sub
 
     <Fact>
+    Public Sub TheEndTimeColumnComparesAsText()
+        Dim cells() As String = Enumerable.Repeat("", 15).ToArray()
+        Dim c As New Comparer(15, SortOrder.Ascending)
+        Assert.True(c.Compare(Row(cells.Concat({"2026年12月09日 10時00分"}).ToArray()), Row(cells.Concat({"2026年12月10日 09時00分"}).ToArray())) < 0)
+    End Sub
+
+    <Fact>
     Public Sub LaterColumnsCompareAsNumbersWithTheirUnits()
         Dim c As New Comparer(4, SortOrder.Ascending)
         Assert.True(c.Compare(Row("", "", "", "", "900 円"), Row("", "", "", "", "1,500 円")) < 0)
