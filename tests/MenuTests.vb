@@ -87,6 +87,7 @@ Public Class MenuTests
                            FreshStart()
                            Using w As New Window(part)
                                Assert.True(w.Reload())
+                               Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
                                w.Click("リスト更新(&R)", "実行")
                                Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
                                Assert.Contains("読み込み中はソートできません。", w.Dialogs.Seen.Last())
@@ -134,6 +135,7 @@ Public Class MenuTests
                                Assert.True(timer.Enabled)
                                Assert.Equal(900000, timer.Interval)
                                w.List.Items.RemoveAt(0)
+                               Threading.Thread.Sleep(1100)
                                timer.Interval = 100
                                Assert.True(WaitFor(Function() w.List.Items.Count = 4 AndAlso w.Panel(2).StartsWith("出品データ取得完了")))
                                w.Click("オプション(&O)", "自動更新", "更新しない")
@@ -155,6 +157,7 @@ Public Class MenuTests
                                w.Click("オプション(&O)", menu, "違反申告を無視する")
                                Assert.True(w.MenuItem("オプション(&O)", menu, "違反申告を無視する").Checked)
                                Assert.Equal(Drawing.Color.FromArgb(255, 0, 0), w.Row("red").BackColor)
+                               Threading.Thread.Sleep(1100)
                                Assert.True(w.Reload())
                                Assert.Equal(w.List.BackColor, w.Row("red").BackColor)
                                w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
@@ -220,10 +223,15 @@ Public Class MenuTests
         Dim info As New ProcessStartInfo("mono", exe) With {.UseShellExecute = False, .WorkingDirectory = StartFolder}
         info.EnvironmentVariables("http_proxy") = "http://127.0.0.1:" + FreePort().ToString()
         Using program As Process = Process.Start(info)
-            ' The start ends in the network message: answer it, then ファイル→終了(X).
-            Process.Start("xdotool", "search --sync --onlyvisible --name ^OK$ windowfocus key Return").WaitForExit()
-            Process.Start("xdotool", "search --sync --onlyvisible --name " + title + " windowfocus key alt+f x").WaitForExit()
-            Assert.True(program.WaitForExit(20000))
+            ' The start ends in the network message: answer it, then ファイル→終了(X); again while keys go astray.
+            For attempt As Integer = 1 To 10
+                If program.WaitForExit(2000) Then Exit For
+                Process.Start("xdotool", "search --onlyvisible --name ^OK$ windowfocus key Return").WaitForExit()
+                Process.Start("xdotool", "search --onlyvisible --name " + title + " windowfocus key alt+f x").WaitForExit()
+            Next
+            Dim ended As Boolean = program.HasExited
+            If Not ended Then program.Kill()
+            Assert.True(ended)
         End Using
     End Sub
 End Class
