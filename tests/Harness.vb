@@ -50,6 +50,17 @@ Friend Module Harness
         If failure IsNot Nothing Then Throw New Exception(failure.ToString())
     End Sub
 
+    ''' <summary>Runs the body with a program's main window, started on a fresh start folder.</summary>
+    ''' <param name="part">1 for 001_AuctionWatcher, 2 for 002_AuctionWatcher.</param>
+    Friend Sub InWindow(ByVal part As Integer, ByVal body As Action(Of Window))
+        OnUiThread(Sub()
+                       FreshStart()
+                       Using w As New Window(part)
+                           body(w)
+                       End Using
+                   End Sub)
+    End Sub
+
     ''' <summary>Pumps the UI thread's messages until the condition holds; False after the time is up.</summary>
     Friend Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30) As Boolean
         Dim deadline As DateTime = DateTime.Now.AddSeconds(seconds)
@@ -73,6 +84,15 @@ Friend Module Harness
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" + port.ToString())
     End Sub
 
+    ''' <summary>Records the URLs that the system's opener hands to the browser.</summary>
+    Friend Function RecordBrowser() As String
+        Dim record As String = Path.GetTempFileName()
+        Dim browser As String = record + ".sh"
+        File.WriteAllText(browser, "#!/bin/sh" + vbLf + "echo ""$1"" >> " + record + vbLf)
+        Process.Start("chmod", "+x " + browser).WaitForExit()
+        Environment.SetEnvironmentVariable("BROWSER", browser)
+        Return record
+    End Function
     ''' <summary>Removes what an earlier run left in the start folder: settings and the log database.</summary>
     Friend Sub FreshStart()
         File.Delete(Path.Combine(StartFolder, "setting.ini"))
@@ -89,8 +109,6 @@ Friend Class Dialogs
     Implements IDisposable
 
     Friend ReadOnly Seen As New List(Of String)
-    ''' <summary>Decides when an open modal window is answered; it may act on the window first.</summary>
-    Friend Answer As Func(Of Form, Boolean) = Function(f) f.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().All(Function(b) b.Text <> "")
     Private WithEvents Ticker As New System.Windows.Forms.Timer() With {.Interval = 100}
 
     Friend Sub New()
@@ -99,7 +117,7 @@ Friend Class Dialogs
 
     Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(w) w.Modal AndAlso w.Visible).ToList()
-            If Not Answer(f) Then Continue For
+            If f.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Any(Function(b) b.Text = "") Then Continue For
             Seen.Add(Describe(f))
             If f.AcceptButton IsNot Nothing Then
                 f.AcceptButton.PerformClick()
@@ -134,6 +152,12 @@ Friend Class Site
         Server.StandardOutput.ReadLine()
         PointHttpAt(Port)
     End Sub
+
+    ''' <summary>One listing of each row colour, with prices and times left that sort apart.</summary>
+    Friend Shared Function Shop() As Site
+        Return New Site("shop", Listing("green", 1500, 0, 0, 1, 0, "3.00:00"), Listing("blue", 2300, 4, 1, 0, 0, "05:30"),
+                        Listing("red", 30000, 0, 2, 0, 0, "00:45:30"), Listing("orange", 800, 0, 0, 0, 1, "1.00:30"))
+    End Function
 
     ''' <summary>A data file line: ID, price, bids, violation reports, unanswered questions, negotiations, time left (d.hh:mm).</summary>
     Friend Shared Function Listing(ByVal id As String, ByVal price As Integer, ByVal bids As Integer, ByVal violations As Integer, ByVal unanswered As Integer, ByVal negotiations As Integer, ByVal left As String) As String
@@ -175,11 +199,13 @@ Friend Class Window
     End Function
 
     Friend Function MenuItem(ByVal ParamArray path() As String) As MenuItem
+        Dim item As MenuItem = Nothing
         Dim items As Menu.MenuItemCollection = Form.Menu.MenuItems
         For Each text As String In path
-            MenuItem = items.Cast(Of MenuItem)().Single(Function(m) m.Text = text)
-            items = MenuItem.MenuItems
+            item = items.Cast(Of MenuItem)().Single(Function(m) m.Text = text)
+            items = item.MenuItems
         Next
+        Return item
     End Function
 
     Friend Sub Click(ByVal ParamArray path() As String)
@@ -197,21 +223,3 @@ Friend Class Window
         Dialogs.Dispose()
     End Sub
 End Class
-
-Friend Module Shop
-    ''' <summary>One listing of each colour, the red one with a bidder-less violation report.</summary>
-    Friend Function Open() As Site
-        Return New Site("shop", Site.Listing("green", 1500, 0, 0, 1, 0, "3.00:00"), Site.Listing("blue", 2300, 4, 1, 0, 0, "05:30"),
-                        Site.Listing("red", 30000, 0, 2, 0, 0, "00:45:30"), Site.Listing("orange", 800, 0, 0, 0, 1, "1.00:30"))
-    End Function
-
-    ''' <summary>Records the URLs that the system's opener hands to the browser.</summary>
-    Friend Function RecordBrowser() As String
-        Dim record As String = Path.GetTempFileName()
-        Dim browser As String = record + ".sh"
-        File.WriteAllText(browser, "#!/bin/sh" + vbLf + "echo ""$1"" >> " + record + vbLf)
-        Process.Start("chmod", "+x " + browser).WaitForExit()
-        Environment.SetEnvironmentVariable("BROWSER", browser)
-        Return record
-    End Function
-End Module

@@ -13,16 +13,13 @@ Public Class MenuTests
     <Theory, InlineData(1), InlineData(2)>
     Public Sub DoubleClickAndHomePageHandTheUrlToTheBrowser(ByVal part As Integer)
         Dim record As String = RecordBrowser()
-        Using site As Site = Shop.Open()
-            OnUiThread(Sub()
-                           FreshStart()
-                           Using w As New Window(part)
-                               Assert.True(w.Reload())
-                               w.Row("blue").Selected = True
-                               Raise(w.List, "OnDoubleClick", EventArgs.Empty)
-                               w.Click("ヘルプ(&H)", "ホームページ(&H)")
-                           End Using
-                       End Sub)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                w.Row("blue").Selected = True
+                Raise(w.List, "OnDoubleClick", EventArgs.Empty)
+                w.Click("ヘルプ(&H)", "ホームページ(&H)")
+            End Sub)
         End Using
         Assert.True(WaitFor(Function() File.ReadAllLines(record).Length = 2))
         Assert.Equal({"http://page.auctions.yahoo.co.jp/jp/auction/blue", If(part = 1, "http://www.author-site.example/", "http://www.homepage.example/")}, File.ReadAllLines(record).OrderBy(Function(l) l))
@@ -30,21 +27,18 @@ Public Class MenuTests
 
     <Theory, InlineData(1), InlineData(2)>
     Public Sub SaveAsHtmlWritesEveryRowInItsColourAndTheFooter(ByVal part As Integer)
-        Using site As Site = Shop.Open()
-            OnUiThread(Sub()
-                           FreshStart()
-                           Using w As New Window(part)
-                               Assert.True(w.Reload())
-                               w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
-                               Dim html As String = SavedFile(w)
-                               Assert.Contains("<tr bgcolor=#9BFF9B><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/green target=_blank>", html)
-                               Assert.Contains("<tr bgcolor=#99CCFF><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/blue", html)
-                               Assert.Contains("<a href=""http://rating.auctions.yahoo.co.jp/jp/show/rating?userID=bidder"" target=_blank>bidder(7)</a>", html)
-                               Assert.Contains("<tr bgcolor=#FF0000><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/red", html)
-                               Assert.Contains(If(part = 1, "<tr bgcolor=#FFCC00><td>", "<tr><td>") + "<a href=http://page.auctions.yahoo.co.jp/jp/auction/orange", html)
-                               Assert.Matches("ファイル作成日時：\d{4}/\d\d/\d\d \d\d:\d\d:\d\d<br>ユーザーID：shop</small>", html)
-                           End Using
-                       End Sub)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
+                Dim html As String = SavedFile(w)
+                Assert.Contains("<tr bgcolor=#9BFF9B><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/green target=_blank>", html)
+                Assert.Contains("<tr bgcolor=#99CCFF><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/blue", html)
+                Assert.Contains("<a href=""http://rating.auctions.yahoo.co.jp/jp/show/rating?userID=bidder"" target=_blank>bidder(7)</a>", html)
+                Assert.Contains("<tr bgcolor=#FF0000><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/red", html)
+                Assert.Contains(If(part = 1, "<tr bgcolor=#FFCC00><td>", "<tr><td>") + "<a href=http://page.auctions.yahoo.co.jp/jp/auction/orange", html)
+                Assert.Matches("ファイル作成日時：\d{4}/\d\d/\d\d \d\d:\d\d:\d\d<br>ユーザーID：shop</small>", html)
+            End Sub)
         End Using
     End Sub
 
@@ -59,20 +53,17 @@ Public Class MenuTests
 
     <Theory, InlineData(1), InlineData(2)>
     Public Sub SaveAsCsvWritesAHeaderEveryRowAndTheFooter(ByVal part As Integer)
-        Using site As Site = Shop.Open()
-            OnUiThread(Sub()
-                           FreshStart()
-                           Using w As New Window(part)
-                               Assert.True(w.Reload())
-                               w.Click("ファイル(&F)", "CSVファイルに保存(&C)")
-                               Dim lines() As String = SavedFile(w).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
-                               Assert.Equal(7, lines.Length)
-                               Assert.StartsWith("""オークションID"",""出品タイトル"",""最高入札者""", lines(0))
-                               Assert.StartsWith("""red"",""商品 red"","""",""100 円"",""30,000 円"",""2"",""0"",""10"",""1"",""3"",", lines(1))
-                               Assert.Matches("^""ファイル作成日時"",""\d{4}/\d\d/\d\d \d\d:\d\d:\d\d""$", lines(5))
-                               Assert.Equal("""ユーザーID"",""shop""", lines(6))
-                           End Using
-                       End Sub)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                w.Click("ファイル(&F)", "CSVファイルに保存(&C)")
+                Dim lines() As String = SavedFile(w).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+                Assert.Equal(7, lines.Length)
+                Assert.StartsWith("""オークションID"",""出品タイトル"",""最高入札者""", lines(0))
+                Assert.StartsWith("""red"",""商品 red"","""",""100 円"",""30,000 円"",""2"",""0"",""10"",""1"",""3"",", lines(1))
+                Assert.Matches("^""ファイル作成日時"",""\d{4}/\d\d/\d\d \d\d:\d\d:\d\d""$", lines(5))
+                Assert.Equal("""ユーザーID"",""shop""", lines(6))
+            End Sub)
         End Using
     End Sub
 
@@ -82,88 +73,76 @@ Public Class MenuTests
 
     <Theory, InlineData(1), InlineData(2)>
     Public Sub ColumnClicksSortAndFlipButAreRefusedWhileLoading(ByVal part As Integer)
-        Using site As Site = Shop.Open()
-            OnUiThread(Sub()
-                           FreshStart()
-                           Using w As New Window(part)
-                               Assert.True(w.Reload())
-                               Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
-                               w.Click("リスト更新(&R)", "実行")
-                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
-                               Assert.Contains("読み込み中はソートできません。", w.Dialogs.Seen.Last())
-                               Assert.True(WaitFor(Function() w.Panel(2).StartsWith("出品データ取得完了")))
-                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(5))
-                               Assert.Equal({"red", "blue", "green", "orange"}, Ids(w))
-                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(5))
-                               Assert.Equal({"orange", "green", "blue", "red"}, Ids(w))
-                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
-                               Assert.Equal({"red", "orange", "green", "blue"}, Ids(w))
-                               Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(w.List.Columns.Count - 1))
-                               Assert.Equal({"red", "blue", "orange", "green"}, Ids(w))
-                           End Using
-                       End Sub)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
+                w.Click("リスト更新(&R)", "実行")
+                Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
+                Assert.Contains("読み込み中はソートできません。", w.Dialogs.Seen.Last())
+                Assert.True(WaitFor(Function() w.Panel(2).StartsWith("出品データ取得完了")))
+                Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(5))
+                Assert.Equal({"red", "blue", "green", "orange"}, Ids(w))
+                Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(5))
+                Assert.Equal({"orange", "green", "blue", "red"}, Ids(w))
+                Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(1))
+                Assert.Equal({"red", "orange", "green", "blue"}, Ids(w))
+                Raise(w.List, "OnColumnClick", New ColumnClickEventArgs(w.List.Columns.Count - 1))
+                Assert.Equal({"red", "blue", "orange", "green"}, Ids(w))
+            End Sub)
         End Using
     End Sub
 
     <Theory, InlineData(1), InlineData(2)>
     Public Sub TextSizeSetsTheListFontAndChecksItsItem(ByVal part As Integer)
-        OnUiThread(Sub()
-                       FreshStart()
-                       PointHttpAt(FreePort())
-                       Using w As New Window(part)
-                           w.Click("オプション(&O)", "文字サイズ", "大")
-                           Assert.Equal(16, w.List.Font.Size)
-                           Assert.Equal({True, False, False}, w.MenuItem("オプション(&O)", "文字サイズ").MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Checked))
-                           w.Click("オプション(&O)", "文字サイズ", "中")
-                           Assert.Equal(12, w.List.Font.Size)
-                           Assert.True(w.MenuItem("オプション(&O)", "文字サイズ", "中").Checked)
-                       End Using
-                   End Sub)
+        PointHttpAt(FreePort())
+        InWindow(part, Sub(w)
+            w.Click("オプション(&O)", "文字サイズ", "大")
+            Assert.Equal(16, w.List.Font.Size)
+            Assert.Equal({True, False, False}, w.MenuItem("オプション(&O)", "文字サイズ").MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Checked))
+            w.Click("オプション(&O)", "文字サイズ", "中")
+            Assert.Equal(12, w.List.Font.Size)
+            Assert.True(w.MenuItem("オプション(&O)", "文字サイズ", "中").Checked)
+        End Sub)
     End Sub
 
     <Theory, InlineData(1), InlineData(2)>
     Public Sub AutoRefreshSetsTheTimerThatReloadsAndNoRefreshStopsIt(ByVal part As Integer)
-        Using site As Site = Shop.Open()
-            OnUiThread(Sub()
-                           FreshStart()
-                           Using w As New Window(part)
-                               Assert.True(w.Reload())
-                               w.Click("オプション(&O)", "自動更新", "15分")
-                               Dim timer As Timer = CType(w.Form.GetType().GetProperty("Timer1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(w.Form), Timer)
-                               Assert.True(w.MenuItem("オプション(&O)", "自動更新", "15分").Checked)
-                               Assert.Equal("自動更新：15分", w.Panel(1))
-                               Assert.True(timer.Enabled)
-                               Assert.Equal(900000, timer.Interval)
-                               w.List.Items.RemoveAt(0)
-                               Threading.Thread.Sleep(1100)
-                               timer.Interval = 100
-                               Assert.True(WaitFor(Function() w.List.Items.Count = 4 AndAlso w.Panel(2).StartsWith("出品データ取得完了")))
-                               w.Click("オプション(&O)", "自動更新", "更新しない")
-                               Assert.False(timer.Enabled)
-                               Assert.False(w.MenuItem("オプション(&O)", "自動更新", "15分").Checked)
-                               Assert.Equal("自動更新：無効", w.Panel(1))
-                           End Using
-                       End Sub)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                w.Click("オプション(&O)", "自動更新", "15分")
+                Dim timer As Timer = CType(w.Form.GetType().GetProperty("Timer1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(w.Form), Timer)
+                Assert.True(w.MenuItem("オプション(&O)", "自動更新", "15分").Checked)
+                Assert.Equal("自動更新：15分", w.Panel(1))
+                Assert.True(timer.Enabled)
+                Assert.Equal(900000, timer.Interval)
+                w.List.Items.RemoveAt(0)
+                Threading.Thread.Sleep(1100)
+                timer.Interval = 100
+                Assert.True(WaitFor(Function() w.List.Items.Count = 4 AndAlso w.Panel(2).StartsWith("出品データ取得完了")))
+                w.Click("オプション(&O)", "自動更新", "更新しない")
+                Assert.False(timer.Enabled)
+                Assert.False(w.MenuItem("オプション(&O)", "自動更新", "15分").Checked)
+                Assert.Equal("自動更新：無効", w.Panel(1))
+            End Sub)
         End Using
     End Sub
 
     <Theory, InlineData(1, "項目の反転"), InlineData(2, "反転の設定")>
     Public Sub IgnoringViolationsTakesRedFromTheNextRefreshAndTheHtml(ByVal part As Integer, ByVal menu As String)
-        Using site As Site = Shop.Open()
-            OnUiThread(Sub()
-                           FreshStart()
-                           Using w As New Window(part)
-                               Assert.True(w.Reload())
-                               w.Click("オプション(&O)", menu, "違反申告を無視する")
-                               Assert.True(w.MenuItem("オプション(&O)", menu, "違反申告を無視する").Checked)
-                               Assert.Equal(Drawing.Color.FromArgb(255, 0, 0), w.Row("red").BackColor)
-                               Threading.Thread.Sleep(1100)
-                               Assert.True(w.Reload())
-                               Assert.Equal(w.List.BackColor, w.Row("red").BackColor)
-                               w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
-                               Assert.DoesNotContain("#FF0000", SavedFile(w))
-                           End Using
-                       End Sub)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                w.Click("オプション(&O)", menu, "違反申告を無視する")
+                Assert.True(w.MenuItem("オプション(&O)", menu, "違反申告を無視する").Checked)
+                Assert.Equal(Drawing.Color.FromArgb(255, 0, 0), w.Row("red").BackColor)
+                Threading.Thread.Sleep(1100)
+                Assert.True(w.Reload())
+                Assert.Equal(w.List.BackColor, w.Row("red").BackColor)
+                w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
+                Assert.DoesNotContain("#FF0000", SavedFile(w))
+            End Sub)
         End Using
     End Sub
 
@@ -208,14 +187,12 @@ Public Class MenuTests
 
     <Theory, InlineData(1, "出品アナライザー2.27"), InlineData(2, "オークションウォッチャー1.96")>
     Public Sub VersionInfoShowsTheNameAndVersion(ByVal part As Integer, ByVal nameAndVersion As String)
-        OnUiThread(Sub()
-                       PointHttpAt(FreePort())
-                       Using w As New Window(part)
-                           w.Click("ヘルプ(&H)", "バージョン情報(&V)")
-                           Assert.StartsWith("バージョン情報: ", w.Dialogs.Seen.Last())
-                           Assert.Contains(nameAndVersion + "　　　　", w.Dialogs.Seen.Last())
-                       End Using
-                   End Sub)
+        PointHttpAt(FreePort())
+        InWindow(part, Sub(w)
+            w.Click("ヘルプ(&H)", "バージョン情報(&V)")
+            Assert.StartsWith("バージョン情報: ", w.Dialogs.Seen.Last())
+            Assert.Contains(nameAndVersion + "　　　　", w.Dialogs.Seen.Last())
+        End Sub)
     End Sub
 
     <Theory, InlineData("AuctionWatcher.exe", "2\.27$"), InlineData("AuctionWatcher_.exe", "1\.96$")>

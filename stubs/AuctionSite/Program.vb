@@ -71,7 +71,7 @@ Module Program
             Return Html("<P>" + Encode(Seller) + " さん、ログインしました。</P>")
         ElseIf url.Host = "openuser.auctions.yahoo.co.jp" AndAlso url.AbsolutePath = "/jp/show/mystatus" Then
             If Not signedIn Then
-                Return Html("<FORM><FIELDSET><LEGEND>ログインフォーム</LEGEND>Yahoo! JAPAN ID とパスワードを入力してください。<BR><INPUT type=checkbox> ログインしたままにする</FIELDSET></FORM>")
+                Return Html("<FORM><FIELDSET><LEGEND>ログインフォーム</LEGEND>ID とパスワードを入力してください。<BR><INPUT type=checkbox> ログインしたままにする</FIELDSET></FORM>")
             End If
             Dim apg As Match = Regex.Match(url.Query, "\bapg=(\d+)")
             Return Html("<B>こんにちは、 " + Encode(Seller) + " さん</B>" + SellingList(If(apg.Success, Integer.Parse(apg.Groups(1).Value), 1)))
@@ -131,6 +131,6 @@ Module Program
     End Function
 
     Private Function Html(ByVal body As String) As String
-        Return "<HTML><HEAD><TITLE>Yahoo!オークション</TITLE></HEAD><BODY>" + body + "</BODY></HTML>"
+        Return "<HTML><HEAD><TITLE>オークション</TITLE></HEAD><BODY>" + body + "</BODY></HTML>"
     End Function
 End Module
