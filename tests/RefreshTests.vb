@@ -38,16 +38,14 @@ Public Class RefreshTests
                 Assert.Equal("45 分", w.List.Items(0).SubItems(w.List.Columns.Count - If(part = 1, 2, 1)).Text)
             End Sub)
         End Using
-        If part = 1 Then Assert.Equal(52L, LogRows(Nothing))
+        If part = 1 Then Assert.Equal(52L, LogRows())
     End Sub
 
-    ''' <summary>Rows in 001's log, of one auction or of all.</summary>
-    Private Shared Function LogRows(ByVal id As String) As Long
+    ''' <summary>Rows in 001's log.</summary>
+    Private Shared Function LogRows() As Long
         Using db As New SQLiteConnection("Data Source=" + IO.Path.Combine(StartFolder, "auclog.db"))
             db.Open()
-            Dim count As New SQLiteCommand("SELECT COUNT(*) FROM log WHERE @id IS NULL OR オークションID = @id", db)
-            count.Parameters.AddWithValue("@id", id)
-            Return CLng(count.ExecuteScalar())
+            Return CLng(New SQLiteCommand("SELECT COUNT(*) FROM log", db).ExecuteScalar())
         End Using
     End Function
 
@@ -115,6 +113,6 @@ Public Class RefreshTests
                 Assert.Equal("ログ情報 - 商品 b", log.Text)
             End Sub)
         End Using
-        Assert.Equal(4L, LogRows(Nothing))
+        Assert.Equal(4L, LogRows())
     End Sub
 End Class
