@@ -42,6 +42,25 @@ Public Class MenuTests
         End Using
     End Sub
 
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub SaveAsHtmlWhileLoadingWritesTheRowsNotYetRead(ByVal part As Integer)
+        Using server As Site = Site.Shop()
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
+                ' The site answers one request at a time, so a connection that sends nothing holds the item pages back.
+                Dim idle As Net.Sockets.TcpClient = Nothing
+                AddHandler w.Form.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().DocumentComplete, Sub() If idle Is Nothing AndAlso w.Panel(2).StartsWith("詳細データ取得中") Then idle = New Net.Sockets.TcpClient("127.0.0.1", server.Port)
+                w.Click("リスト更新(&R)", "実行")
+                Assert.True(WaitFor(Function() idle IsNot Nothing))
+                w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")
+                Assert.Contains("</a></td><td align=center nowrap>-</td>", SavedFile(w))
+                idle.Close()
+                Assert.True(WaitFor(Function() w.Panel(2).StartsWith("出品データ取得完了")))
+            End Sub)
+        End Using
+    End Sub
+
     ''' <summary>The text of the file named in the saved message, which is then removed.</summary>
     Private Shared Function SavedFile(ByVal w As Window) As String
         Assert.True(WaitFor(Function() w.Dialogs.Seen.Last().Contains(" に保存しました。")))
@@ -160,6 +179,7 @@ Public Class MenuTests
                            w.Form.Close()
                        End Using
                        Assert.True(File.Exists(Path.Combine(StartFolder, "setting.ini")))
+                       Directory.SetCurrentDirectory(Path.GetTempPath()) ' started from a shortcut that names another working folder
                        Using w As New Window(part)
                            Assert.Equal(New Drawing.Rectangle(40, 30, 900, 500), w.Form.Bounds)
                            Assert.Equal(150, w.List.Columns(2).Width)

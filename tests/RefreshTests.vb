@@ -41,6 +41,45 @@ Public Class RefreshTests
         If part = 1 Then Assert.Equal(52L, LogRows())
     End Sub
 
+    <Theory, InlineData(1), InlineData(2)>
+    Public Sub ItemPagesThatCannotBeReadAreReportedAndTheRunStillEnds(ByVal part As Integer)
+        Using server As New Site("seller", Site.Listing("a", 100, 0, 0, 0, 0, "01:00"), Site.Listing("b", 100, 0, 0, 0, 0, "02:00"), Site.Listing("c", 100, 0, 0, 0, 0, "03:00"))
+            InWindow(part, Sub(w)
+                Assert.True(w.Reload())
+                Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
+                ' The site is out of reach from the moment its list has been read.
+                AddHandler w.Form.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().DocumentComplete, Sub() If w.Panel(2).StartsWith("詳細データ取得中") Then PointHttpAt(FreePort())
+                w.Click("リスト更新(&R)", "実行")
+                Assert.True(WaitFor(Function() w.Panel(2).StartsWith("出品データ取得完了")))
+                Assert.Contains("オークションページ解析中にエラーが発生しました。", w.Dialogs.Seen.Last())
+                Assert.Equal("-", w.Row("c").SubItems(3).Text)
+            End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALogRowThatCannotBeWrittenRollsTheRunsLogBackAndTheRunStillEnds()
+        Using server As New Site("seller", Site.Listing("b", 100, 0, 0, 0, 0, "01:00"), Site.Listing("a", 100, 0, 0, 0, 0, "02:00"), Site.Listing("c", 100, 0, 0, 0, 0, "03:00"))
+            InWindow(1, Sub(w)
+                Assert.True(WaitFor(Function() w.Dialogs.Seen.Count = 2))
+                ' The log already holds "a" at every second of the next minute, as a second copy of the program would write it.
+                Using db As New SQLiteConnection("Data Source=auclog.db"), insert As New SQLiteCommand("INSERT INTO log (オークションID, 更新日時) VALUES ('a', @date)", db)
+                    db.Open()
+                    insert.Parameters.Add("@date", Data.DbType.String)
+                    For s As Integer = 0 To 59
+                        insert.Parameters(0).Value = DateTime.Now.AddSeconds(s).ToString("yyyy/MM/dd HH:mm:ss")
+                        insert.ExecuteNonQuery()
+                    Next
+                End Using
+                Assert.True(w.Reload())
+                Assert.True(WaitFor(Function() w.Dialogs.Seen.Count > 2, 1))
+                Assert.Equal(3, w.Dialogs.Seen.Count)
+                Assert.Contains("データベースの更新に失敗しました。", w.Dialogs.Seen(2))
+            End Sub)
+        End Using
+        Assert.Equal(60L, LogRows())
+    End Sub
+
     ''' <summary>Rows in 001's log.</summary>
     Private Shared Function LogRows() As Long
         Using db As New SQLiteConnection("Data Source=" + IO.Path.Combine(StartFolder, "auclog.db"))

@@ -49,6 +49,10 @@ Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+        ' "auclog.db" and "./setting.ini" are kept in the startup folder, where the settings are
+        ' saved, whatever working folder a shortcut names.
+        Directory.SetCurrentDirectory(Application.StartupPath)
+
         'ブラウザーラッパー
         Me.BrowserWrapper = New BrowserWrapper(Me.AxWebBrowser1)
         ' バージョン情報
@@ -204,6 +208,12 @@ Public Class Form1
         Me.Text = "出品アナライザー" + Version
 
         ' 更新開始
+        ' A run still reading item pages commits what it has logged before the list is cleared.
+        If scn.State = ConnectionState.Open Then
+            comm.CommandText = "COMMIT TRANSACTION WRITE"
+            comm.ExecuteNonQuery()
+            scn.Close()
+        End If
         ListView1.Items.Clear()
         ListViewSortOrder = SortOrder.Ascending
         ' Sorts on column 14 (remaining time) before rows arrive, so list rows are inserted in
@@ -443,6 +453,7 @@ Public Class Form1
             Dim tose As String = ""
             Dim x_body As String
             Dim mitou As String = ""
+            Dim parsed As Boolean = False
 
             x_body = AxWebBrowser1.Document.body.innerHTML
             x_body = Regex.Replace(x_body, "\s+(sizcache\d+|sizset)=""\d+""", "")
@@ -523,6 +534,7 @@ Public Class Form1
                 Me.ListView1.Items(Count).SubItems(12).Text = rec(5)
                 Me.ListView1.Items(Count).SubItems(13).Text = rec(6)
                 Me.ListView1.Items(Count).SubItems(15).Text = tose
+                parsed = True
 
             Catch ex As Exception
                 MessageBox.Show("オークションページ解析中にエラーが発生しました。" + vbCrLf + "Yahoo!オークションのシステムに変更があった可能性があります。" + vbCrLf + vbCrLf + ex.ToString(), "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -539,7 +551,9 @@ Public Class Form1
                 insComm.Parameters.AddWithValue("@watch", rec(2))
                 insComm.Parameters.AddWithValue("@violation", rec(5))
                 insComm.Parameters.AddWithValue("@date", DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss"))
-                insComm.ExecuteNonQuery()
+                ' A page that failed to parse is not logged. While scn is closed, because the run's
+                ' transaction could not begin or a failed insert rolled it back, the run logs nothing.
+                If parsed AndAlso scn.State = ConnectionState.Open Then insComm.ExecuteNonQuery()
             Catch ex As Exception
                 MessageBox.Show("データベースの更新に失敗しました。" + vbCrLf + vbCrLf + ex.ToString())
                 If scn.State = ConnectionState.Open Then
@@ -550,7 +564,9 @@ Public Class Form1
             End Try
 
             ' 状態に応じてハイライト
-            If rec(6) <> "0" Then
+            If Not parsed Then
+                ' A page that failed to parse leaves its row as it was.
+            ElseIf rec(6) <> "0" Then
                 ' 未回答の質問
                 Me.ListView1.Items(Count).BackColor = Color.FromArgb(155, 255, 155)
             ElseIf rec(3) <> "0" Then
@@ -564,8 +580,8 @@ Public Class Form1
                 Me.ListView1.Items(Count).BackColor = Color.FromArgb(255, 204, 0)
             End If
 
-            ' After the last row, the run ends: the stage becomes "LoadEnd", the transaction is
-            ' committed and scn is closed.
+            ' After the last row, the run ends: the stage becomes "LoadEnd", and the transaction is
+            ' committed and scn closed, unless a failed insert has rolled it back already.
             If Count + 1 < Me.ListView1.Items.Count Then
                 Count += 1
                 StatusBarPanel2.Text = "詳細データ取得中(" + (Count + 1).ToString + "/" + Me.ListView1.Items.Count.ToString + ")"
@@ -573,9 +589,11 @@ Public Class Form1
             Else
                 StatusBarPanel2.Text = "出品データ取得完了(" + DateTime.Now.ToString("yyyy/MM/dd HH:mm:ss") + ")"
                 BrowsFlag = "LoadEnd"
-                comm.CommandText = "COMMIT TRANSACTION WRITE"
-                comm.ExecuteNonQuery()
-                scn.Close()
+                If scn.State = ConnectionState.Open Then
+                    comm.CommandText = "COMMIT TRANSACTION WRITE"
+                    comm.ExecuteNonQuery()
+                    scn.Close()
+                End If
             End If
         End If
     End Sub
@@ -610,6 +628,9 @@ Public Class Form1
             For i1 As Integer = 0 To ListView1.Items.Count - 1
                 If Me.ListView1.Items(i1).SubItems(3).Text = "" Then
                     i6 = "<br>"
+                ElseIf Me.ListView1.Items(i1).SubItems(3).Text.IndexOf("(") = -1 Then
+                    ' A row whose item page has not been read keeps its "-" placeholder, shown with no link.
+                    i6 = Me.ListView1.Items(i1).SubItems(3).Text
                 Else
                     ' The rating link uses the bidder cell up to "(", which relies on the
                     ' "name(rating)" form built in the detail stage.
@@ -883,6 +904,8 @@ Public Class Form1
             scn2.Close()
         Catch ex As Exception
             MessageBox.Show(ex.ToString())
+            scn2.Close()
+            Exit Sub
         End Try
 
         'データを表示

@@ -32,6 +32,10 @@ Public Class Form1
 
         BrowserWrapper = New BrowserWrapper(AxWebBrowser1)
 
+        ' setting.ini is read from the startup folder, where it is saved, whatever working folder a
+        ' shortcut names.
+        Directory.SetCurrentDirectory(Application.StartupPath)
+
         Me.Text = "オークションウォッチャー" & Version
 
         '設定ファイル読み込み
@@ -340,63 +344,68 @@ Public Class Form1
             Dim PData As Object
             Dim bid As Integer
 
-            PData = AxWebBrowser1.Document.body.innerHTML
-            StringControl.DeleteHead(PData, "<TH class=decBg01>入札件数</TH>")
-            PageData(3) = StringControl.GetBetween2(PData, "Bids"">", "</")
-            StringControl.DeleteHead(PData, "<TH>個数<BR>")
-            StringControl.DeleteHead(PData, "</TD>")
-            bid = StringControl.GetBetween2(PData, ">", "</TD>")
-            StringControl.DeleteHead(PData, "<TH>開始時の価格</TH>")
-            PageData(4) = StringControl.GetBetween2(PData, "Price"">", "</TD>")
-            StringControl.DeleteHead(PData, "<TH>最高額入札者</TH>")
-            StringControl.DeleteHead(PData, "</TD>")
-            PageData(7) = StringControl.GetBetween2(PData, "<TD>", "</TD>")
-            If PageData(7).ToString.IndexOf("なし") = -1 Then
-                If PageData(7).ToString.IndexOf("評価") <> -1 Then
-                    PageData(7) = PageData(7).ToString.Substring(0, PageData(7).ToString.IndexOf("&")).Replace(" / 評価：", "(") & ")"
+            ' A page that cannot be read, such as an error page, is reported and its row left as it was.
+            Try
+                PData = AxWebBrowser1.Document.body.innerHTML
+                StringControl.DeleteHead(PData, "<TH class=decBg01>入札件数</TH>")
+                PageData(3) = StringControl.GetBetween2(PData, "Bids"">", "</")
+                StringControl.DeleteHead(PData, "<TH>個数<BR>")
+                StringControl.DeleteHead(PData, "</TD>")
+                bid = StringControl.GetBetween2(PData, ">", "</TD>")
+                StringControl.DeleteHead(PData, "<TH>開始時の価格</TH>")
+                PageData(4) = StringControl.GetBetween2(PData, "Price"">", "</TD>")
+                StringControl.DeleteHead(PData, "<TH>最高額入札者</TH>")
+                StringControl.DeleteHead(PData, "</TD>")
+                PageData(7) = StringControl.GetBetween2(PData, "<TD>", "</TD>")
+                If PageData(7).ToString.IndexOf("なし") = -1 Then
+                    If PageData(7).ToString.IndexOf("評価") <> -1 Then
+                        PageData(7) = PageData(7).ToString.Substring(0, PageData(7).ToString.IndexOf("&")).Replace(" / 評価：", "(") & ")"
+                    Else
+                        PageData(7) = PageData(7).ToString.Substring(0, PageData(7).ToString.IndexOf("<BR>")).Replace(" / ", "(") & ")"
+                    End If
                 Else
-                    PageData(7) = PageData(7).ToString.Substring(0, PageData(7).ToString.IndexOf("<BR>")).Replace(" / ", "(") & ")"
+                    PageData(7) = ""
                 End If
-            Else
-                PageData(7) = ""
-            End If
 
-            StringControl.DeleteHead(PData, "<TH vAlign=top>アクセス総数</TH>")
-            PageData(0) = StringControl.GetBetween2(PData, "<TD>： ", "</TD>")
-            StringControl.DeleteHead(PData, "<TH vAlign=top>ウォッチリストに追加された数</TH>")
-            PageData(2) = StringControl.GetBetween2(PData, "<TD>： ", "</TD>")
-            StringControl.DeleteHead(PData, "友だちにメールを送られた数</A>")
-            PageData(1) = StringControl.GetBetween2(PData, "<TD>： ", "</TD>")
-            StringControl.DeleteHead(PData, ">違反商品の申告をされた数</A>")
-            StringControl.DeleteHead(PData, "：")
-            PageData(5) = StringControl.GetBetween2(PData, """>", "</A>")
+                StringControl.DeleteHead(PData, "<TH vAlign=top>アクセス総数</TH>")
+                PageData(0) = StringControl.GetBetween2(PData, "<TD>： ", "</TD>")
+                StringControl.DeleteHead(PData, "<TH vAlign=top>ウォッチリストに追加された数</TH>")
+                PageData(2) = StringControl.GetBetween2(PData, "<TD>： ", "</TD>")
+                StringControl.DeleteHead(PData, "友だちにメールを送られた数</A>")
+                PageData(1) = StringControl.GetBetween2(PData, "<TD>： ", "</TD>")
+                StringControl.DeleteHead(PData, ">違反商品の申告をされた数</A>")
+                StringControl.DeleteHead(PData, "：")
+                PageData(5) = StringControl.GetBetween2(PData, """>", "</A>")
 
-            If PData.IndexOf("未回答の質問が<A") <> -1 Then
-                StringControl.DeleteHead(PData, "未回答の質問が<A")
-                PageData(6) = StringControl.GetBetween2(PData, """>", "件</A>")
-            Else
-                PageData(6) = "0"
-            End If
-
-            ListView1.Items(Count).SubItems(3).Text = PageData(7)
-            ListView1.Items(Count).SubItems(4).Text = PageData(4)
-            ListView1.Items(Count).SubItems(6).Text = bid
-            ListView1.Items(Count).SubItems(7).Text = PageData(3)
-            ListView1.Items(Count).SubItems(8).Text = PageData(0)
-            ListView1.Items(Count).SubItems(9).Text = PageData(1)
-            ListView1.Items(Count).SubItems(10).Text = PageData(2)
-            ListView1.Items(Count).SubItems(11).Text = PageData(5)
-            ListView1.Items(Count).SubItems(12).Text = PageData(6)
-
-            If Not PageData(6) = "0" Then
-                ListView1.Items(Count).BackColor = Color.FromArgb(155, 255, 155) '緑
-            ElseIf Not PageData(3) = "0" Then
-                ListView1.Items(Count).BackColor = Color.FromArgb(153, 192, 255) '青
-            ElseIf MenuItem30.Checked = False Then
-                If Not PageData(5) = "0" Then
-                    ListView1.Items(Count).BackColor = Color.FromArgb(255, 0, 0) '赤
+                If PData.IndexOf("未回答の質問が<A") <> -1 Then
+                    StringControl.DeleteHead(PData, "未回答の質問が<A")
+                    PageData(6) = StringControl.GetBetween2(PData, """>", "件</A>")
+                Else
+                    PageData(6) = "0"
                 End If
-            End If
+
+                ListView1.Items(Count).SubItems(3).Text = PageData(7)
+                ListView1.Items(Count).SubItems(4).Text = PageData(4)
+                ListView1.Items(Count).SubItems(6).Text = bid
+                ListView1.Items(Count).SubItems(7).Text = PageData(3)
+                ListView1.Items(Count).SubItems(8).Text = PageData(0)
+                ListView1.Items(Count).SubItems(9).Text = PageData(1)
+                ListView1.Items(Count).SubItems(10).Text = PageData(2)
+                ListView1.Items(Count).SubItems(11).Text = PageData(5)
+                ListView1.Items(Count).SubItems(12).Text = PageData(6)
+
+                If Not PageData(6) = "0" Then
+                    ListView1.Items(Count).BackColor = Color.FromArgb(155, 255, 155) '緑
+                ElseIf Not PageData(3) = "0" Then
+                    ListView1.Items(Count).BackColor = Color.FromArgb(153, 192, 255) '青
+                ElseIf MenuItem30.Checked = False Then
+                    If Not PageData(5) = "0" Then
+                        ListView1.Items(Count).BackColor = Color.FromArgb(255, 0, 0) '赤
+                    End If
+                End If
+            Catch ex As Exception
+                MessageBox.Show("オークションページ解析中にエラーが発生しました。" + vbCrLf + "Yahoo!オークションのシステムに変更があった可能性があります。" + vbCrLf + vbCrLf + ex.ToString, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
 
             If Count + 1 < ListView1.Items.Count Then
                 Count = Count + 1
@@ -455,6 +464,9 @@ Public Class Form1
             For i = 0 To ListView1.Items.Count - 1
                 If ListView1.Items(i).SubItems(3).Text = "" Then
                     UlData = "<br>"
+                ElseIf ListView1.Items(i).SubItems(3).Text.IndexOf("(") = -1 Then
+                    ' A row whose item page has not been read keeps its "-" placeholder, shown with no link.
+                    UlData = ListView1.Items(i).SubItems(3).Text
                 Else
                     UlData = "<a href=""http://rating.auctions.yahoo.co.jp/jp/show/rating?userID=" + ListView1.Items(i).SubItems(3).Text.Substring(0, ListView1.Items(i).SubItems(3).Text.IndexOf("(")) + """ target=_blank>" + ListView1.Items(i).SubItems(3).Text + "</a>"
                 End If
