@@ -189,6 +189,12 @@ Friend Class Window
         End Get
     End Property
 
+    Friend ReadOnly Property Browser As AxSHDocVw.AxWebBrowser
+        Get
+            Return Form.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single()
+        End Get
+    End Property
+
     ''' <summary>Status bar panels: 0 the browser's status, 1 auto refresh, 2 progress.</summary>
     Friend Function Panel(ByVal index As Integer) As String
         Return Form.Controls.OfType(Of StatusBar)().Single().Panels(index).Text

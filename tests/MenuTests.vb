@@ -50,7 +50,7 @@ Public Class MenuTests
                 Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
                 ' The site answers one request at a time, so a connection that sends nothing holds the item pages back.
                 Dim idle As Net.Sockets.TcpClient = Nothing
-                AddHandler w.Form.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().DocumentComplete, Sub() If idle Is Nothing AndAlso w.Panel(2).StartsWith("詳細データ取得中") Then idle = New Net.Sockets.TcpClient("127.0.0.1", server.Port)
+                AddHandler w.Browser.DocumentComplete, Sub() If idle Is Nothing AndAlso w.Panel(2).StartsWith("詳細データ取得中") Then idle = New Net.Sockets.TcpClient("127.0.0.1", server.Port)
                 w.Click("リスト更新(&R)", "実行")
                 Assert.True(WaitFor(Function() idle IsNot Nothing))
                 w.Click("ファイル(&F)", "HTMLファイルに保存(&S)")

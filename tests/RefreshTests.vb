@@ -48,7 +48,7 @@ Public Class RefreshTests
                 Assert.True(w.Reload())
                 Threading.Thread.Sleep(1100) ' 001 logs a refresh under its second
                 ' The site is out of reach from the moment its list has been read.
-                AddHandler w.Form.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().DocumentComplete, Sub() If w.Panel(2).StartsWith("詳細データ取得中") Then PointHttpAt(FreePort())
+                AddHandler w.Browser.DocumentComplete, Sub() If w.Panel(2).StartsWith("詳細データ取得中") Then PointHttpAt(FreePort())
                 w.Click("リスト更新(&R)", "実行")
                 Assert.True(WaitFor(Function() w.Panel(2).StartsWith("出品データ取得完了")))
                 Assert.Contains("オークションページ解析中にエラーが発生しました。", w.Dialogs.Seen.Last())

@@ -11,7 +11,7 @@ Public Class StartTests
             Assert.True(WaitFor(Function() w.Dialogs.Seen.Count > 0))
             Assert.Contains("出品リストにアクセスできませんでした。", w.Dialogs.Seen(0))
             Assert.Equal(title, w.Form.Text)
-            Assert.IsType(Of AuctionWatcher_.BrowserWrapper)(w.Form.Controls.OfType(Of AxSHDocVw.AxWebBrowser)().Single().ClientSite)
+            Assert.IsType(Of AuctionWatcher_.BrowserWrapper)(w.Browser.ClientSite)
             Assert.Equal("", w.Panel(2))
         End Sub)
         If part = 1 Then
