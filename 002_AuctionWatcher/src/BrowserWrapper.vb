@@ -12,10 +12,7 @@ Public Enum DLCTL As Integer
     NO_FRAMEDOWNLOAD = &H1000 'フレームダウンロードを許可しない
     SILENT = &H40000000 '認証ダイアログを表示しない
     OFFLINEIFNOTCONNECTED = &H80000000 '未接続ならオフライン
-    ''' <summary>
-    ''' Uses the same bit as OFFLINEIFNOTCONNECTED.
-    ''' </summary>
-    OFFLINE = &H80000000
+    OFFLINE = OFFLINEIFNOTCONNECTED
     PRAGMA_NO_CACHE = &H4000 'リロードのたびにダウンロード
     FORCEOFFLINE = &H10000000 'オフラインで動作する→ダウンロードしない
     NO_BEHAVIORS = &H8000 '動的作用を無視
@@ -72,7 +69,7 @@ End Enum
         ''' The browser asks for DispId -5512 and applies the returned flags to what it downloads
         ''' and runs.
         ''' </summary>
-        <DispId(-5512)> Public Function DispidAmbientDlcontrol() As Integer
+        <DispId(DISPID_AMBIENT_DLCONTROL)> Public Function DispidAmbientDlcontrol() As Integer
             Return DLCTL.SILENT Or DLCTL.NO_FRAMEDOWNLOAD Or DLCTL.DOWNLOADONLY Or DLCTL.NO_DLACTIVEXCTLS Or DLCTL.NO_RUNACTIVEXCTLS
         End Function
 
