@@ -7,21 +7,21 @@ Public Class Comparer
     Implements System.Collections.IComparer
 
     Public ComparisonMode As ComparisonMode
-    Private Columns As Integer
+    Private Column As Integer
     Public SortOrder As System.Windows.Forms.SortOrder
 
     Public Sub New()
     End Sub
 
-    Public Sub New(ByVal Columns As Integer, ByVal sortOrder As System.Windows.Forms.SortOrder)
+    Public Sub New(ByVal Column As Integer, ByVal sortOrder As System.Windows.Forms.SortOrder)
         ' The first four columns and 001's end time (column 15) sort as text; any other column sorts
         ' as a number.
-        If Columns < 4 OrElse Columns = 15 Then
+        If Column < 4 OrElse Column = 15 Then
             ComparisonMode = AuctionWatcher_.ComparisonMode.String
         Else
             ComparisonMode = AuctionWatcher_.ComparisonMode.Number
         End If
-        Me.Columns = Columns
+        Me.Column = Column
         Me.SortOrder = sortOrder
     End Sub
 
@@ -43,8 +43,8 @@ Public Class Comparer
         Dim lviY As ListViewItem = CType(y, ListViewItem)
 
         ' 比較する列の値
-        CompareX = lviX.SubItems.Item(Columns).Text
-        CompareY = lviY.SubItems.Item(Columns).Text
+        CompareX = lviX.SubItems.Item(Column).Text
+        CompareY = lviY.SubItems.Item(Column).Text
         ' 値を比較して比較結果を返す
         Select Case ComparisonMode
             Case AuctionWatcher_.ComparisonMode.Number '数値で比較
