@@ -251,12 +251,11 @@ Public Class Form1
             Exit Sub
         End If
         If BrowsFlag = "SellingList" Then     '出品リスト
-            Dim foo(5) As Object
+            Dim listing(5) As Object
             Dim i1 As Integer
             Dim i2 As Integer
-            Dim it As Object
+            Dim rest As Object
             Dim end_page As Boolean = False
-            Dim first_page As Boolean = True
             Dim x_body As Object
 
             x_body = AxWebBrowser1.Document.body.innerHTML
@@ -304,30 +303,30 @@ Public Class Form1
                     MessageBox.Show("ログイン後に「リスト更新 - 実行」をクリックしてください。" + vbCrLf + vbCrLf + "ログイン時「次回からIDの入力を省略」に必ずチェックを入れてください。", "未ログイン", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' After the login dialog closes, nothing reloads. The user starts the refresh
                     ' again, and BrowsFlag stays "SellingList".
-                    Dim g1 As New LoginForm
-                    g1.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
-                    g1.ShowDialog()
-                    g1.Dispose()
+                    Dim loginWindow As New LoginForm
+                    loginWindow.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
+                    loginWindow.ShowDialog()
+                    loginWindow.Dispose()
                     ' バージョン情報
                     Me.Text = "出品アナライザー" + Version
                     Exit Sub
                 ElseIf InStr(x_body, "パスワードの再確認") <> Nothing Then
                     StatusBarPanel2.Text = ""
                     MessageBox.Show("パスワード入力後に「リスト更新 - 実行」をクリックしてください。", "パスワードの確認", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    Dim g2 As New LoginForm
-                    g2.WebBrowser1.Navigate("http://openuser.auctions.yahoo.co.jp/jp/show/mystatus?select=selling")
-                    g2.ShowDialog()
-                    g2.Dispose()
+                    Dim loginWindow As New LoginForm
+                    loginWindow.WebBrowser1.Navigate("http://openuser.auctions.yahoo.co.jp/jp/show/mystatus?select=selling")
+                    loginWindow.ShowDialog()
+                    loginWindow.Dispose()
                     ' バージョン情報
                     Me.Text = "出品アナライザー" + Version
                     Exit Sub
                 ElseIf InStr(x_body, "利用登録ナビ") <> Nothing Then
                     StatusBarPanel2.Text = ""
                     MessageBox.Show("現在ログイン中のIDはオークション登録が行われていません。" + vbCrLf + "オークション登録されたIDでログイン後に「リスト更新 - 実行」をクリックしてください。" + vbCrLf + vbCrLf + "ログイン時「次回からIDの入力を省略」に必ずチェックを入れてください。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Dim g3 As New LoginForm
-                    g3.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
-                    g3.ShowDialog()
-                    g3.Dispose()
+                    Dim loginWindow As New LoginForm
+                    loginWindow.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
+                    loginWindow.ShowDialog()
+                    loginWindow.Dispose()
                     ' バージョン情報
                     Me.Text = "出品アナライザー" + Version
                     Exit Sub
@@ -344,30 +343,30 @@ Public Class Form1
                 End If
             Else
                 ' 開始位置文字列の抽出
-                it = Mid(x_body, i1)
+                rest = Mid(x_body, i1)
                 ' 出品件数分データを取得
-                Do While first_page = True
+                Do
                     ' データの区切りを探す
-                    i1 = InStr(it, "http://page")
+                    i1 = InStr(rest, "http://page")
                     If i1 = 0 Then
                         Exit Do
                     Else
                         ' URL処理
-                        it = Mid(it, i1)        'URL
-                        i1 = InStr(it, ">")
+                        rest = Mid(rest, i1)        'URL
+                        i1 = InStr(rest, ">")
                         ' The link text runs `...auction/ID">Title</A>`. Taking i1 - 2 characters
                         ' drops both the closing quote and the ">".
-                        foo(0) = Mid(it, 1, i1 - 2)
-                        foo(4) = foo(0)
+                        listing(0) = Mid(rest, 1, i1 - 2)
+                        listing(4) = listing(0)
                         ' タイトル
-                        i2 = InStr(it, "</A>")
-                        foo(1) = Mid(it, i1 + 1, i2 - i1 - 1)
+                        i2 = InStr(rest, "</A>")
+                        listing(1) = Mid(rest, i1 + 1, i2 - i1 - 1)
                         ' オークションID
-                        i1 = InStr(foo(0), "auction/")
-                        ' 8 is the length of "auction/", so foo(0) keeps only the auction ID.
-                        foo(0) = Mid(foo(0), i1 + 8)
+                        i1 = InStr(listing(0), "auction/")
+                        ' 8 is the length of "auction/", so listing(0) keeps only the auction ID.
+                        listing(0) = Mid(listing(0), i1 + 8)
                         ' 現在の価格
-                        i1 = InStr(it, "<TD noWrap align=right><B>")
+                        i1 = InStr(rest, "<TD noWrap align=right><B>")
                         ' A row without a price cell or time cell ends this page's loop. Rows
                         ' added before it are kept.
                         If i1 = 0 Then
@@ -375,44 +374,44 @@ Public Class Form1
                         Else
                             ' 26 is the length of "<TD noWrap align=right><B>"; 23 below is the
                             ' same string without "<B>".
-                            it = Mid(it, i1 + 26)
-                            i1 = InStr(it, "</B></TD>")
-                            foo(2) = Mid(it, 1, i1 - 1)
+                            rest = Mid(rest, i1 + 26)
+                            i1 = InStr(rest, "</B></TD>")
+                            listing(2) = Mid(rest, 1, i1 - 1)
                             ' 残り時間
-                            i1 = InStr(it, "<TD noWrap align=right>")
+                            i1 = InStr(rest, "<TD noWrap align=right>")
                             If i1 = 0 Then
                                 Exit Do
                             Else
-                                it = Mid(it, i1 + 23)
-                                i1 = InStr(it, "<A")
-                                foo(3) = Mid(it, 1, i1 - 1)
-                                ' foo(3) is a prefix of it starting at position 1. Positions found
-                                ' in foo(3) are therefore valid in it, which is why Mid reads from
-                                ' it. The red/bold form keeps the trailing 分.
-                                If foo(3) Like "*red><B>*" Then
-                                    i1 = InStr(foo(3), "<B>")
-                                    i2 = InStr(foo(3), "分")
-                                    foo(3) = Mid(it, i1 + 3, i2 - i1 - 2)
-                                ElseIf foo(3) Like "*</FONT>" Then
-                                    i1 = InStr(foo(3), "red>")
-                                    i2 = InStr(foo(3), "</FONT>")
-                                    foo(3) = Mid(it, i1 + 4, i2 - i1 - 4)
+                                rest = Mid(rest, i1 + 23)
+                                i1 = InStr(rest, "<A")
+                                listing(3) = Mid(rest, 1, i1 - 1)
+                                ' listing(3) is a prefix of rest starting at position 1. Positions found
+                                ' in listing(3) are therefore valid in rest, which is why Mid reads from
+                                ' rest. The red/bold form keeps the trailing 分.
+                                If listing(3) Like "*red><B>*" Then
+                                    i1 = InStr(listing(3), "<B>")
+                                    i2 = InStr(listing(3), "分")
+                                    listing(3) = Mid(rest, i1 + 3, i2 - i1 - 2)
+                                ElseIf listing(3) Like "*</FONT>" Then
+                                    i1 = InStr(listing(3), "red>")
+                                    i2 = InStr(listing(3), "</FONT>")
+                                    listing(3) = Mid(rest, i1 + 4, i2 - i1 - 4)
                                 End If
                                 ' データの終わりに移動
-                                i1 = InStr(it, "</TD></TR>")
+                                i1 = InStr(rest, "</TD></TR>")
                                 ' 10 is the length of "</TD></TR>", so the next search starts
                                 ' after this row.
-                                it = Mid(it, i1 + 10)
+                                rest = Mid(rest, i1 + 10)
                                 ' 特殊文字を復元
-                                foo(1) = foo(1).Replace("&quot;", """")
-                                foo(1) = foo(1).Replace("&lt;", "<")
-                                foo(1) = foo(1).Replace("&gt;", ">")
-                                foo(1) = foo(1).Replace("&nbsp;", " ")
+                                listing(1) = listing(1).Replace("&quot;", """")
+                                listing(1) = listing(1).Replace("&lt;", "<")
+                                listing(1) = listing(1).Replace("&gt;", ">")
+                                listing(1) = listing(1).Replace("&nbsp;", " ")
                                 ' &amp; is decoded last, so "&amp;lt;" becomes "&lt;" rather than
                                 ' "<".
-                                foo(1) = foo(1).Replace("&amp;", "&")
+                                listing(1) = listing(1).Replace("&amp;", "&")
                                 ' リストに追加
-                                Me.ListView1.Items.Add(New System.Windows.Forms.ListViewItem(New String() {foo(4), foo(0), foo(1), "-", "-", foo(2), "-", "-", "-", "-", "-", "-", "-", "-", foo(3), ""}))
+                                Me.ListView1.Items.Add(New System.Windows.Forms.ListViewItem(New String() {listing(4), listing(0), listing(1), "-", "-", listing(2), "-", "-", "-", "-", "-", "-", "-", "-", listing(3), ""}))
                             End If
                         End If
                     End If
@@ -450,9 +449,9 @@ Public Class Form1
             End If
         ElseIf BrowsFlag = "PageData" Then     ' オークション個別ページ
             Dim rec(7) As String
-            Dim tose As String = ""
+            Dim end_time As String = ""
             Dim x_body As String
-            Dim mitou As String = ""
+            Dim negotiations As String = ""
             Dim parsed As Boolean = False
 
             x_body = AxWebBrowser1.Document.body.innerHTML
@@ -466,7 +465,7 @@ Public Class Form1
                 '個数
                 StringControl.DeleteHead(x_body, "<TH>個数<BR>")
                 StringControl.DeleteHead(x_body, "</TD>")
-                Dim kk As Integer = StringControl.GetBetween2(x_body, ">", "</TD>")
+                Dim quantity As Integer = StringControl.GetBetween2(x_body, ">", "</TD>")
 
                 '開始価格
                 StringControl.DeleteHead(x_body, "<TH>開始時の価格</TH>")
@@ -479,11 +478,11 @@ Public Class Form1
                 ' "なし" means no bidder, which gives an empty cell. Otherwise the cell becomes
                 ' "name(rating)", for example "name / 評価：12&..." becomes "name(12)". The HTML
                 ' export depends on this "(" to cut the name for the rating link.
-                If rec(7).ToString().IndexOf("なし") = -1 Then
-                    If rec(7).ToString().IndexOf("評価") <> -1 Then
-                        rec(7) = rec(7).ToString().Substring(0, rec(7).ToString().IndexOf("&")).Replace(" / 評価：", "(") + ")"
+                If rec(7).IndexOf("なし") = -1 Then
+                    If rec(7).IndexOf("評価") <> -1 Then
+                        rec(7) = rec(7).Substring(0, rec(7).IndexOf("&")).Replace(" / 評価：", "(") + ")"
                     Else
-                        rec(7) = rec(7).ToString().Substring(0, rec(7).ToString().IndexOf("<BR>")).Replace(" / ", "(") + ")"
+                        rec(7) = rec(7).Substring(0, rec(7).IndexOf("<BR>")).Replace(" / ", "(") + ")"
                     End If
                 Else
                     rec(7) = ""
@@ -492,7 +491,7 @@ Public Class Form1
                 ' 終了時刻
                 StringControl.DeleteHead(x_body, "<TH>終了日時</TH>")
                 StringControl.DeleteHead(x_body, "</TD>")
-                tose = StringControl.GetBetween2(x_body, "EndTime"">", "<BR>")
+                end_time = StringControl.GetBetween2(x_body, "EndTime"">", "<BR>")
 
                 ' アクセス、メール、ウォッチリスト、違反申告
                 StringControl.DeleteHead(x_body, "<TH vAlign=top>アクセス総数</TH>")
@@ -517,23 +516,23 @@ Public Class Form1
                 ' 値下げ交渉
                 If x_body.IndexOf("未対応の交渉が<A") <> -1 Then
                     StringControl.DeleteHead(x_body, "未対応の交渉が<A")
-                    mitou = StringControl.GetBetween2(x_body, """>", "件</A>")
+                    negotiations = StringControl.GetBetween2(x_body, """>", "件</A>")
                 Else
-                    mitou = "0"
+                    negotiations = "0"
                 End If
 
                 ' データ書き込み
                 Me.ListView1.Items(Count).SubItems(3).Text = rec(7)
                 Me.ListView1.Items(Count).SubItems(4).Text = rec(4)
-                Me.ListView1.Items(Count).SubItems(6).Text = kk
+                Me.ListView1.Items(Count).SubItems(6).Text = quantity
                 Me.ListView1.Items(Count).SubItems(7).Text = rec(3)
                 Me.ListView1.Items(Count).SubItems(8).Text = rec(0)
                 Me.ListView1.Items(Count).SubItems(9).Text = rec(1)
                 Me.ListView1.Items(Count).SubItems(10).Text = rec(2)
-                Me.ListView1.Items(Count).SubItems(11).Text = mitou
+                Me.ListView1.Items(Count).SubItems(11).Text = negotiations
                 Me.ListView1.Items(Count).SubItems(12).Text = rec(5)
                 Me.ListView1.Items(Count).SubItems(13).Text = rec(6)
-                Me.ListView1.Items(Count).SubItems(15).Text = tose
+                Me.ListView1.Items(Count).SubItems(15).Text = end_time
                 parsed = True
 
             Catch ex As Exception
@@ -575,7 +574,7 @@ Public Class Form1
             ElseIf MenuItem30.Checked = False AndAlso rec(5) <> "0" Then
                 ' 違反申告
                 Me.ListView1.Items(Count).BackColor = Color.FromArgb(255, 0, 0)
-            ElseIf mitou <> "0" Then
+            ElseIf negotiations <> "0" Then
                 ' 値下げ交渉
                 Me.ListView1.Items(Count).BackColor = Color.FromArgb(255, 204, 0)
             End If
@@ -695,18 +694,18 @@ Public Class Form1
 
     Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
         ' ログイン
-        Dim l1 As New LoginForm
-        l1.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
-        l1.ShowDialog()
-        l1.Dispose()
+        Dim loginWindow As New LoginForm
+        loginWindow.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
+        loginWindow.ShowDialog()
+        loginWindow.Dispose()
     End Sub
 
     Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
         ' ログアウト
-        Dim l2 As New LoginForm
-        l2.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&logout=1&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
-        l2.ShowDialog()
-        l2.Dispose()
+        Dim loginWindow As New LoginForm
+        loginWindow.WebBrowser1.Navigate("http://login.yahoo.co.jp/config/login?.lg=jp&.intl=jp&logout=1&.src=auc&.done=http://auctions.yahoo.co.jp/jp")
+        loginWindow.ShowDialog()
+        loginWindow.Dispose()
     End Sub
 
     Private Sub Form1_UnLoad(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
