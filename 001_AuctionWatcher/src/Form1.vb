@@ -768,30 +768,29 @@ Public Class Form1
     Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         ' 統計情報
         Dim i As Integer = ListView1.Items.Count
-        Dim total_fixed As Integer = 0
         Dim total_num As Integer = 0
         Dim bcount As Integer = 0
         Dim total_price As Integer = 0
-        Dim fixed_total_price As Integer = 0
+        Dim expected_price As Integer = 0
         Try
             Dim i1 As Integer = 0
             For i1 = 0 To (i - 1)
-                Dim tmp As Integer = Int(ListView1.Items(i1).SubItems(6).Text)
-                Dim fixed As Integer = Int(ListView1.Items(i1).SubItems(7).Text)
+                Dim num As Integer = Int(ListView1.Items(i1).SubItems(6).Text)
+                Dim bids As Integer = Int(ListView1.Items(i1).SubItems(7).Text)
                 ' Price text such as "1,500 円" is reduced to 1500. A "-" placeholder, from a row
                 ' not yet loaded, raises an error and aborts the statistics.
                 Dim price As Integer = Int(ListView1.Items(i1).SubItems(5).Text.Replace(",", "").Replace(" 円", ""))
-                total_price += (price * tmp)
-                total_fixed += tmp
+                total_price += (price * num)
+                total_num += num
                 If Int(ListView1.Items(i1).SubItems(7).Text) > 0 Then
                     bcount += 1
                     ' The expected total counts only items with bids, at most one item per bid.
                     ' Price 1500, quantity 3 and 2 bids add 3000, while the listed total adds
                     ' 4500.
-                    If tmp <= fixed Then
-                        fixed_total_price += (price * tmp)
+                    If num <= bids Then
+                        expected_price += (price * num)
                     Else
-                        fixed_total_price += (price * fixed)
+                        expected_price += (price * bids)
                     End If
                 End If
             Next
@@ -801,9 +800,9 @@ Public Class Form1
         End Try
         Dim mes As String = "オークション数：" + i.ToString + vbCrLf
         mes += "入札のあるオークション数：" + bcount.ToString + vbCrLf
-        mes += "出品商品数：" + total_fixed.ToString + vbCrLf
+        mes += "出品商品数：" + total_num.ToString + vbCrLf
         mes += "出品金額：" + Format(total_price, "C") + vbCrLf
-        mes += "落札予想金額：" + Format(fixed_total_price, "C")
+        mes += "落札予想金額：" + Format(expected_price, "C")
         Dim s As New StatisticalInfo(mes)
     End Sub
 
