@@ -92,14 +92,14 @@ Public Class Form1
                 Dim m As Int16 = 0
                 Dim i1 As Integer
                 Dim i2 As Integer
-                Dim ix As Object
-                Dim Buff As Integer = FreeFile()
-                FileOpen(Buff, "./setting.ini", OpenMode.Input)
-                Do Until EOF(Buff)
-                    a += LineInput(Buff)
+                Dim column_widths As Object
+                Dim file_number As Integer = FreeFile()
+                FileOpen(file_number, "./setting.ini", OpenMode.Input)
+                Do Until EOF(file_number)
+                    a += LineInput(file_number)
                     m += 1
                 Loop
-                FileClose(Buff)
+                FileClose(file_number)
 
                 ' Without [WindowPositionX], the file has the older layout: ListViewWidth,
                 ' WindowWidth and WindowHeight in that fixed order, sliced by offsets. 16, 14 and
@@ -111,7 +111,7 @@ Public Class Form1
                     i2 = InStr(a, "[WindowWidth]=")
                     ' With a = "[ListViewWidth]=91,118[WindowWidth]=...", i1 = 1 and i2 = 23, so
                     ' Mid(a, 17, 23 - 1 - 16) gives "91,118".
-                    ix = Mid(a, i1 + 16, i2 - i1 - 16)
+                    column_widths = Mid(a, i1 + 16, i2 - i1 - 16)
 
                     i1 = InStr(a, "[WindowHeight]=")
                     Me.Width = Mid(a, i2 + 14, i1 - i2 - 14)
@@ -119,7 +119,7 @@ Public Class Form1
                     ' taken.
                     Me.Height = Mid(a, i1 + 15)
                 Else
-                    ix = StringControl.GetBetween(a, "[ListViewWidth]=", "[")
+                    column_widths = StringControl.GetBetween(a, "[ListViewWidth]=", "[")
                     ' 2.17以降の設定ファイルの場合
                     Me.Width = StringControl.GetBetween(a, "[WindowWidth]=", "[")
                     Me.Height = StringControl.GetBetween(a, "[WindowHeight]=", "[")
@@ -164,20 +164,19 @@ Public Class Form1
                 ' Widths are restored for columns 1 to 15 only. Column 0 (URL) keeps its designer
                 ' width of 0. If fewer than 15 values are present, the exception is swallowed:
                 ' earlier columns get the saved widths and the rest keep their designer widths.
-                Dim bb() As Object = New Object(14) {}
-                bb = Split(ix, ",")
+                Dim widths() As Object = Split(column_widths, ",")
                 Try
                     For m = 1 To 15
-                        ListView1.Columns.Item(m).Width = Int(bb(m - 1))
+                        ListView1.Columns.Item(m).Width = Int(widths(m - 1))
                     Next m
                 Catch ex As Exception
                 End Try
                 a = Nothing
-                Buff = Nothing
+                file_number = Nothing
                 i1 = Nothing
                 i2 = Nothing
-                ix = Nothing
-                bb = Nothing
+                column_widths = Nothing
+                widths = Nothing
                 m = Nothing
             Else
                 ' With no settings file, the small size is marked to match the designer font of 9
@@ -622,48 +621,48 @@ Public Class Form1
             ' HTML-encoded; the other cells are inserted as they are.
             Dim h As Object = "<html><head><title>■出品リスト■</title><style>td { font-size:11pt; }</style></head><body>" + vbCrLf
             h += "<table border=1 cellspacing=0 cellpadding=3 width=100%><tr align=center bgcolor=#CCCCCC><td nowrap><b>出品タイトル</td><td width=8% nowrap><b>最高入札者</td><td width=8% nowrap><b>開始価格</td><td width=8% nowrap><b>現在の価格</td><td width=3% nowrap><b>個数</td><td width=3% nowrap><b>入札数</td><td width=3% nowrap><b>アクセス</td><td width=3% nowrap><b>メール</td><td width=3% nowrap><b>ウォッチ</td><td width=3% nowrap><b>値下げ交渉</td><td width=3% nowrap><b>違反申告</td><td width=3% nowrap><b>未回答質問</td><td width=3% nowrap><b>残り時間</td><td width=13% nowrap><b>終了日時</td></tr>" + vbCrLf
-            Dim i6 As String
-            Dim v0 As Object
+            Dim bidder As String
+            Dim file_number As Object
             For i1 As Integer = 0 To ListView1.Items.Count - 1
                 If Me.ListView1.Items(i1).SubItems(3).Text = "" Then
-                    i6 = "<br>"
+                    bidder = "<br>"
                 ElseIf Me.ListView1.Items(i1).SubItems(3).Text.IndexOf("(") = -1 Then
                     ' A row whose item page has not been read keeps its "-" placeholder, shown with no link.
-                    i6 = Me.ListView1.Items(i1).SubItems(3).Text
+                    bidder = Me.ListView1.Items(i1).SubItems(3).Text
                 Else
                     ' The rating link uses the bidder cell up to "(", which relies on the
                     ' "name(rating)" form built in the detail stage.
-                    i6 = "<a href=""http://rating.auctions.yahoo.co.jp/jp/show/rating?userID=" + Me.ListView1.Items(i1).SubItems(3).Text.Substring(0, Me.ListView1.Items(i1).SubItems(3).Text.IndexOf("(")) + """ target=_blank>" + Me.ListView1.Items(i1).SubItems(3).Text + "</a>"
+                    bidder = "<a href=""http://rating.auctions.yahoo.co.jp/jp/show/rating?userID=" + Me.ListView1.Items(i1).SubItems(3).Text.Substring(0, Me.ListView1.Items(i1).SubItems(3).Text.IndexOf("(")) + """ target=_blank>" + Me.ListView1.Items(i1).SubItems(3).Text + "</a>"
                 End If
                 If Me.ListView1.Items(i1).SubItems(13).Text <> "0" Then
                     ' 未回答の質問
-                    h += "<tr bgcolor=#9BFF9B><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + i6 + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
+                    h += "<tr bgcolor=#9BFF9B><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + bidder + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
                 ElseIf Me.ListView1.Items(i1).SubItems(7).Text <> "0" Then
                     ' 入札あり
-                    h += "<tr bgcolor=#99CCFF><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + i6 + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
+                    h += "<tr bgcolor=#99CCFF><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + bidder + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
                 ElseIf MenuItem30.Checked = False AndAlso Me.ListView1.Items(i1).SubItems(12).Text <> "0" Then
                     ' 違反申告
-                    h += "<tr bgcolor=#FF0000><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + i6 + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
+                    h += "<tr bgcolor=#FF0000><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + bidder + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
                 ElseIf Me.ListView1.Items(i1).SubItems(11).Text <> "0" Then
                     ' 値下げ交渉
-                    h += "<tr bgcolor=#FFCC00><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + i6 + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
+                    h += "<tr bgcolor=#FFCC00><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + bidder + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
                 Else
                     ' その他
-                    h += "<tr><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + i6 + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
+                    h += "<tr><td><a href=http://page.auctions.yahoo.co.jp/jp/auction/" + Me.ListView1.Items(i1).SubItems(1).Text + " target=_blank>" + System.Net.WebUtility.HtmlEncode(Me.ListView1.Items(i1).SubItems(2).Text) + "</a></td><td align=center nowrap>" + bidder + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(4).Text + "</td><td align=right nowrap>" + Me.ListView1.Items(i1).SubItems(5).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(6).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(7).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(8).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(9).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(10).Text + "</td></td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(11).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(12).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(13).Text + "</td><td align=center nowrap>" + Me.ListView1.Items(i1).SubItems(14).Text + "</td><td nowrap>" + Me.ListView1.Items(i1).SubItems(15).Text + "</td>" + vbCrLf
                 End If
             Next i1
             h += "</table>" + vbCrLf + "<p align=right><small>ファイル作成日時：" + Format(Now, "yyyy/MM/dd HH:mm:ss") + "<br>ユーザーID：" + UserId + "</small></p>"
             h += vbCrLf + "</body></html>"
-            v0 = FreeFile()
-            FileOpen(v0, Me.SaveHtml.FileName, OpenMode.Output)
-            Print(v0, h)
-            FileClose(v0)
+            file_number = FreeFile()
+            FileOpen(file_number, Me.SaveHtml.FileName, OpenMode.Output)
+            Print(file_number, h)
+            FileClose(file_number)
             ' The save dialog can change the current directory. The relative paths "auclog.db" and
             ' "./setting.ini" resolve against it, so it is restored to the startup folder.
             Directory.SetCurrentDirectory(Application.StartupPath)
             MessageBox.Show(Me.SaveHtml.FileName + " に保存しました。", "ファイルの保存", MessageBoxButtons.OK, MessageBoxIcon.Information)
             h = Nothing
-            v0 = Nothing
+            file_number = Nothing
         End If
     End Sub
 
@@ -679,16 +678,16 @@ Public Class Form1
             ' Two footer rows follow the data: the creation time and the login ID.
             c += """ファイル作成日時"",""" + Format(Now, "yyyy/MM/dd HH:mm:ss") + """" + vbCrLf
             c += """ユーザーID"",""" + UserId + """" + vbCrLf
-            Dim d As Object = FreeFile()
-            FileOpen(d, Me.SaveCsv.FileName, OpenMode.Output)
-            Print(d, c)
-            FileClose(d)
+            Dim file_number As Object = FreeFile()
+            FileOpen(file_number, Me.SaveCsv.FileName, OpenMode.Output)
+            Print(file_number, c)
+            FileClose(file_number)
             ' Restores the current directory for the same reason as the HTML export, because the
             ' database and settings paths are relative.
             Directory.SetCurrentDirectory(Application.StartupPath)
             MessageBox.Show(Me.SaveCsv.FileName + " に保存しました。", "ファイルの保存", MessageBoxButtons.OK, MessageBoxIcon.Information)
             c = Nothing
-            d = Nothing
+            file_number = Nothing
         End If
     End Sub
 
@@ -710,36 +709,36 @@ Public Class Form1
 
     Private Sub Form1_UnLoad(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closed
         ' アンロード 設定保存
-        Dim ab As Object
-        Dim af As Integer
-        Dim autoup As Integer
-        Dim mallow As Integer
+        Dim settings As Object
+        Dim file_number As Integer
+        Dim reload_time As Integer
+        Dim ignore_violation As Integer
 
         Try
-            autoup = 0
+            reload_time = 0
             If MenuItem22.Checked = True Then
-                autoup = 15
+                reload_time = 15
             ElseIf MenuItem23.Checked = True Then
-                autoup = 30
+                reload_time = 30
             ElseIf MenuItem24.Checked Then
-                autoup = 60
+                reload_time = 60
             End If
 
             ' 違反申告無視
-            mallow = 0
+            ignore_violation = 0
             If MenuItem30.Checked = True Then
-                mallow = 1
+                ignore_violation = 1
             End If
             ' Saved in the newer layout with one key per line, so the loader takes the
             ' [WindowPositionX] branch. Widths are written for columns 1 to 15 in the order the
             ' loader reads them, and TextSize must stay last.
-            ab = "[ListViewWidth]=" + ListView1.Columns.Item(1).Width.ToString + "," + ListView1.Columns.Item(2).Width.ToString() + "," + ListView1.Columns.Item(3).Width.ToString() + "," + ListView1.Columns.Item(4).Width.ToString() + "," + ListView1.Columns.Item(5).Width.ToString() + "," + ListView1.Columns.Item(6).Width.ToString() + "," + ListView1.Columns.Item(7).Width.ToString() + "," + ListView1.Columns.Item(8).Width.ToString() + "," + ListView1.Columns.Item(9).Width.ToString() + "," + ListView1.Columns.Item(10).Width.ToString() + "," + ListView1.Columns.Item(11).Width.ToString() + "," + ListView1.Columns.Item(12).Width.ToString() + "," + ListView1.Columns.Item(13).Width.ToString() + "," + ListView1.Columns.Item(14).Width.ToString() + "," + ListView1.Columns.Item(15).Width.ToString() + vbCrLf + "[WindowWidth]=" + Me.Size.Width.ToString + vbCrLf + "[WindowHeight]=" + Me.Size.Height.ToString + vbCrLf + "[WindowPositionX]=" + Me.Left.ToString + vbCrLf + "[WindowPositionY]=" + Me.Top.ToString + vbCrLf + "[ReloadTime]=" + autoup.ToString + vbCrLf + "[IgnoreViolation]=" + mallow.ToString + vbCrLf + "[TextSize]=" + ListView1.Font.Size.ToString + vbCrLf
-            af = FreeFile()
-            FileOpen(af, Application.StartupPath + "\setting.ini", OpenMode.Output)
-            Print(af, ab)
-            FileClose(af)
-            ab = Nothing
-            af = 0
+            settings = "[ListViewWidth]=" + ListView1.Columns.Item(1).Width.ToString + "," + ListView1.Columns.Item(2).Width.ToString() + "," + ListView1.Columns.Item(3).Width.ToString() + "," + ListView1.Columns.Item(4).Width.ToString() + "," + ListView1.Columns.Item(5).Width.ToString() + "," + ListView1.Columns.Item(6).Width.ToString() + "," + ListView1.Columns.Item(7).Width.ToString() + "," + ListView1.Columns.Item(8).Width.ToString() + "," + ListView1.Columns.Item(9).Width.ToString() + "," + ListView1.Columns.Item(10).Width.ToString() + "," + ListView1.Columns.Item(11).Width.ToString() + "," + ListView1.Columns.Item(12).Width.ToString() + "," + ListView1.Columns.Item(13).Width.ToString() + "," + ListView1.Columns.Item(14).Width.ToString() + "," + ListView1.Columns.Item(15).Width.ToString() + vbCrLf + "[WindowWidth]=" + Me.Size.Width.ToString + vbCrLf + "[WindowHeight]=" + Me.Size.Height.ToString + vbCrLf + "[WindowPositionX]=" + Me.Left.ToString + vbCrLf + "[WindowPositionY]=" + Me.Top.ToString + vbCrLf + "[ReloadTime]=" + reload_time.ToString + vbCrLf + "[IgnoreViolation]=" + ignore_violation.ToString + vbCrLf + "[TextSize]=" + ListView1.Font.Size.ToString + vbCrLf
+            file_number = FreeFile()
+            FileOpen(file_number, Application.StartupPath + "\setting.ini", OpenMode.Output)
+            Print(file_number, settings)
+            FileClose(file_number)
+            settings = Nothing
+            file_number = 0
         Catch ex As Exception
             MessageBox.Show("設定ファイルの書き込み中にエラーが発生しました。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End
