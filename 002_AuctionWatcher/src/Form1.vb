@@ -1,4 +1,3 @@
-Imports System.Object
 Imports System.IO
 Imports AxSHDocVw
 
@@ -179,8 +178,7 @@ Public Class Form1
     Private Sub AxWebBrowser1_DocumentComplete(ByVal sender As System.Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_DocumentCompleteEvent) Handles AxWebBrowser1.DocumentComplete
         If Me.BrowsFlag = "SellingList" Then
             Dim PData(5) As Object
-            Dim flag As Boolean = False
-            Dim flg As Boolean = True
+            Dim lastPage As Boolean = False
             Dim source As Object
             Dim temp1 As Integer
             Dim temp2 As Integer
@@ -209,7 +207,7 @@ Public Class Form1
                         MessageBox.Show("出品中のオークションはありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     Else
-                        flag = True
+                        lastPage = True
                     End If
                 ElseIf InStr(source, "一致するページはありませんでした。") <> 0 Then
                     If Cnt = 1 Then
@@ -217,7 +215,7 @@ Public Class Form1
                         MessageBox.Show("出品中のオークションはありません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     Else
-                        flag = True
+                        lastPage = True
                     End If
                 Else
                     'セッションが切れてログインしていない?
@@ -268,7 +266,7 @@ Public Class Form1
                 'レスポンスデータから余計な部分を削除
                 data1 = Mid(source, temp1)
 
-                While flg
+                While True
                     temp1 = InStr(data1, "http://page")
                     If temp1 = 0 Then
                         Exit While
@@ -322,11 +320,11 @@ Public Class Form1
                 End While
                 If Cnt > 60 Then
                     MessageBox.Show("取得情報が上限の3000件を超えました。")
-                    flag = True
+                    lastPage = True
                 End If
             End If
 
-            If flag = False Then
+            If lastPage = False Then
                 Cnt = Cnt + 1
                 AxWebBrowser1.Navigate("http://openuser.auctions.yahoo.co.jp/jp/show/mystatus?select=selling&apg=" + Cnt.ToString + "")
             Else
@@ -342,7 +340,7 @@ Public Class Form1
 
             Dim PageData(7)
             Dim PData As Object
-            Dim bid As Integer
+            Dim quantity As Integer
 
             ' A page that cannot be read, such as an error page, is reported and its row left as it was.
             Try
@@ -351,7 +349,7 @@ Public Class Form1
                 PageData(3) = StringControl.GetBetween2(PData, "Bids"">", "</")
                 StringControl.DeleteHead(PData, "<TH>個数<BR>")
                 StringControl.DeleteHead(PData, "</TD>")
-                bid = StringControl.GetBetween2(PData, ">", "</TD>")
+                quantity = StringControl.GetBetween2(PData, ">", "</TD>")
                 StringControl.DeleteHead(PData, "<TH>開始時の価格</TH>")
                 PageData(4) = StringControl.GetBetween2(PData, "Price"">", "</TD>")
                 StringControl.DeleteHead(PData, "<TH>最高額入札者</TH>")
@@ -386,7 +384,7 @@ Public Class Form1
 
                 ListView1.Items(Count).SubItems(3).Text = PageData(7)
                 ListView1.Items(Count).SubItems(4).Text = PageData(4)
-                ListView1.Items(Count).SubItems(6).Text = bid
+                ListView1.Items(Count).SubItems(6).Text = quantity
                 ListView1.Items(Count).SubItems(7).Text = PageData(3)
                 ListView1.Items(Count).SubItems(8).Text = PageData(0)
                 ListView1.Items(Count).SubItems(9).Text = PageData(1)
