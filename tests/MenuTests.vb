@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Jobs 4, 5, 6, 7, 10, 11, 12, 13, 14, 15 and 16, in each program, on a loaded list.</summary>
+''' <summary>Opening a page, the exports, sort, text size, auto refresh, ignoring violations, settings, home page, version and exit, in each program, on a loaded list.</summary>
 Public Class MenuTests
     Private Shared Sub Raise(ByVal control As Control, ByVal onEvent As String, ByVal e As EventArgs)
         control.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {e})

@@ -4,7 +4,7 @@ Imports System.Linq
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Jobs 2, 2a, 2b, 3, 8, 9 and 17, with the site stand-in, in each program that has them.</summary>
+''' <summary>Refresh (signed out, no listings), log in and out, statistics, the log window and the browser status, with the site stand-in, in each program that has them.</summary>
 Public Class RefreshTests
     ''' <summary>52 listings, so the list runs to a second page, four of them coloured.</summary>
     Private Shared Function ShopOf52() As Site

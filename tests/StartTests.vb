@@ -1,7 +1,7 @@
 Imports System.Data.SQLite
 Imports Xunit
 
-''' <summary>Job 1 (start) and 2c (site unreachable), in each program.</summary>
+''' <summary>The start, and a refresh with the site unreachable, in each program.</summary>
 Public Class StartTests
     <Theory, InlineData(1, "出品アナライザー2.27"), InlineData(2, "オークションウォッチャー1.96")>
     Public Sub StartSetsTheBrowsersSiteAndEndsInTheNetworkMessage(ByVal part As Integer, ByVal title As String)
